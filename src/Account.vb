@@ -97,7 +97,7 @@ NEW_GUID:
         Next
         Return FIND_RESULT_ERROR_NOTFOUND
     End Function
-    Default Public Property Items(ByVal nIndex As Integer) As CMailAccount
+    Default Public Property Item(ByVal nIndex As Integer) As CMailAccount
         Get
             Return m_Items(nIndex)
         End Get
@@ -109,7 +109,7 @@ NEW_GUID:
     ''' A negative index from FindIndexFromName, or an empty list, makes the array access throw. The
     ''' Catch turns that into Nothing for Get and a silent no-op for Set.
     ''' </summary>
-    Default Public Property Items(ByVal strName As String) As CMailAccount
+    Default Public Property Item(ByVal strName As String) As CMailAccount
         Get
             Dim r As CMailAccount = Nothing
             Try
@@ -418,7 +418,7 @@ Public Class CAppSettings
         Public Name As String
         Public Width As Integer
         Public Align As System.Windows.Forms.HorizontalAlignment
-        Public Sub SetItem(ByVal strName As String, ByVal nWidth As Integer, ByVal nAlign As System.Windows.Forms.HorizontalAlignment)
+        Public Sub SetItem(ByVal strName As String, ByVal nWidth As Integer, Optional ByVal nAlign As System.Windows.Forms.HorizontalAlignment = System.Windows.Forms.HorizontalAlignment.Left)
             Name = strName
             Width = nWidth
             Align = nAlign

@@ -1,4 +1,6 @@
 Module Module1
+    Private Declare Function IsThemeActive Lib "uxtheme" () As Boolean
+
     ''' <summary>
     ''' タブコントロールにXPスタイルを与える
     ''' </summary>

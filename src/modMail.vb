@@ -972,4 +972,16 @@ Module modMail
 
 #End Region
 
+#Region "FileRead_HeaderEx"
+    ''' <summary>メールファイルのヘッダー（最初の空行まで、各行 CRLF 付き）を読む</summary>
+    ''' <param name="strFilePath">メールファイルのパス</param>
+    ''' <param name="ret_Header">メールヘッダー</param>
+    Public Function FileRead_HeaderEx(ByVal strFilePath As String, ByRef ret_Header As String) As Boolean
+        Dim f As New CFile
+        If f.Open(strFilePath, CFile.ENUM_ACCESS_MODE.TEXT_READ, CFile.ENUM_ENCODING_NAME.SHIFT_JIS) = False Then Return False
+        FileRead_HeaderEx = f.TextReadTo("", ret_Header)
+        f.Close()
+    End Function
+#End Region
+
 End Module

@@ -7,16 +7,16 @@ Module modString
             (ByVal Locale As Integer, _
             ByVal dwFlags As Integer, _
             ByRef lpDate As SYSTEMTIME, _
-            <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpFormat As String, _
-            <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpDateStr As String, _
+            <MarshalAs(UnmanagedType.LPWStr)> ByVal lpFormat As String, _
+            ByVal lpDateStr As StringBuilder, _
             ByVal cchDate As Integer) As Integer
 
     Private Declare Unicode Function GetTimeFormat Lib "kernel32" Alias "GetTimeFormatW" _
             (ByVal Locale As Integer, _
             ByVal dwFlags As Integer, _
             ByRef lpTime As SYSTEMTIME, _
-            <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpFormat As String, _
-            <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpTimeStr As String, _
+            <MarshalAs(UnmanagedType.LPWStr)> ByVal lpFormat As String, _
+            ByVal lpTimeStr As StringBuilder, _
             ByVal cchTime As Integer) As Integer
 
     Private Structure SYSTEMTIME
@@ -30,6 +30,31 @@ Module modString
         Dim wMilliseconds As Short
     End Structure
 
+
+    Private Declare Unicode Function DrawTextBuffer Lib "user32" Alias "DrawTextW" _
+            (ByVal hDC As IntPtr, ByVal lpStr As StringBuilder, ByVal nCount As Integer, _
+            ByRef lpRect As TEXT_RECT, ByVal wFormat As Integer) As Integer
+
+    Private Structure TEXT_RECT
+        Dim Left, Top, Right, Bottom As Integer
+    End Structure
+
+    Private Const DT_SINGLELINE As Integer = &H20
+    Private Const DT_NOPREFIX As Integer = &H800
+    Private Const DT_END_ELLIPSIS As Integer = &H8000
+    Private Const DT_MODIFYSTRING As Integer = &H10000
+
+    ''' <summary>
+    ''' 幅 nWidth に収まらない文字列を末尾 "..." で切り詰める（末尾に NUL が残ることがある）
+    ''' </summary>
+    Public Function GetEndEllipsisText(ByVal hDC As IntPtr, ByVal strText As String, ByVal nWidth As Integer) As String
+        Dim sb As New StringBuilder(strText & New String(vbNullChar, 4))
+        Dim r As TEXT_RECT
+        r.Right = nWidth
+        r.Bottom = 100
+        DrawTextBuffer(hDC, sb, -1, r, DT_SINGLELINE Or DT_NOPREFIX Or DT_END_ELLIPSIS Or DT_MODIFYSTRING)
+        Return sb.ToString()
+    End Function
 
     Private Const LOCALE_USER_DEFAULT As Integer = &H400
     Private Const DATE_SHORTDATE As Integer = &H1       '/* use short date picture */
@@ -47,7 +72,7 @@ Module modString
         ts.wMilliseconds = d.Millisecond
 
         Dim strDate As String
-        Dim bufstr As String
+        Dim bufstr As StringBuilder
         Dim ret As Integer, fmt As Integer
         Dim dwFlags As Integer
 
@@ -64,16 +89,16 @@ Module modString
             strDate = Nothing
 
             'get the required buffer size
-            bufstr = Strings("" & Chr(0), 254)
+            bufstr = New StringBuilder(254)
             dwFlags = 0
 
             ret = GetDateFormat(LOCALE_USER_DEFAULT, fmt, ts, strDate, bufstr, dwFlags)
 
             'now use the required buffer size
-            bufstr = Strings("" & Chr(0), ret)
+            bufstr = New StringBuilder(ret)
             ret = GetDateFormat(LOCALE_USER_DEFAULT, fmt, ts, strDate, bufstr, ret)
             ' ret counts the terminating null: a ret of 11 keeps 10 characters.
-            sDate = Mid$(bufstr, 1, ret - 1)
+            sDate = Mid$(bufstr.ToString(), 1, ret - 1)
 
         End If
 
@@ -85,11 +110,11 @@ Module modString
             strDate = Nothing
 
             'get the required buffer size
-            bufstr = Strings("" & Chr(0), 254)
+            bufstr = New StringBuilder(254)
             ret = GetTimeFormat(LOCALE_USER_DEFAULT, DATE_LONGDATE, ts, strDate, bufstr, dwFlags)
-            bufstr = Strings("" & Chr(0), ret)
+            bufstr = New StringBuilder(ret)
             ret = GetTimeFormat(LOCALE_USER_DEFAULT, DATE_LONGDATE, ts, strDate, bufstr, ret)
-            sTime = Mid$(bufstr, 1, ret - 1)
+            sTime = Mid$(bufstr.ToString(), 1, ret - 1)
 
             ' sDate is Nothing when bDate is False. VB compares Nothing equal to "", so no space
             ' is added.
