@@ -632,8 +632,9 @@ Partial Public Class frmMain
             If btn.ImageIndex = 1 Then
                 btn.DropDownMenu = _
                     New System.Windows.Forms.ContextMenu(m_Menus_Account3)
-            Else
-                btn.DropDownMenu = Nothing
+            ElseIf Not btn.DropDownMenu Is Nothing Then
+                ' Mono refuses Nothing here, so an empty menu takes the old one's place.
+                btn.DropDownMenu = New System.Windows.Forms.ContextMenu
             End If
         Next
     End Sub
