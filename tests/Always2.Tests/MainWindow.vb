@@ -4,20 +4,27 @@ Imports System.IO
 Public Class MainWindow
     Implements IDisposable
 
-    Public ReadOnly Work As New WorkDir
+    Public ReadOnly Work As WorkDir
     Public Form As frmMain
 
-    Public Sub New(Optional ByVal server As Dovecot = Nothing, Optional ByVal strSettings As String = "")
-        modLisence.HasLisence = True
+    'work を渡すと、その作業フォルダに前回保存されたもので起動する
+    Public Sub New(Optional ByVal server As Dovecot = Nothing, Optional ByVal strSettings As String = "", Optional ByVal work As WorkDir = Nothing, Optional ByVal bLisence As Boolean = True)
+        modLisence.HasLisence = bLisence
         '初回起動の manifest コピーと再起動は済んだものとする
         File.WriteAllText(Application.StartupPath & "\always" & Replace(Application.ProductVersion, ".", "") & ".exe.manifest", "")
-        If Not server Is Nothing Then
-            Dim acc As CMailAccountManager.CMailAccount = server.Account()
-            acc.Password = EncryptString(acc.Password, "ENCRYPTION_KEY_PLACEHOLDER")
-            SaveMailAccount_Version2("Account\MailAccount_1.dat", acc)
+        If work Is Nothing Then
+            Me.Work = New WorkDir
+            If Not server Is Nothing Then
+                Dim acc As CMailAccountManager.CMailAccount = server.Account()
+                acc.Password = EncryptString(acc.Password, "ENCRYPTION_KEY_PLACEHOLDER")
+                SaveMailAccount_Version2("Account\MailAccount_1.dat", acc)
+            End If
+            'ショートカット作成の確認は済み、起動時は最小化しない
+            File.WriteAllText("app-settings.dat", "CreatedShortcutFileVersion=99" & vbCrLf & "Startup_Minimized=False" & vbCrLf & strSettings)
+        Else
+            Me.Work = work
+            Environment.CurrentDirectory = work.Dir
         End If
-        'ショートカット作成の確認は済み、起動時は最小化しない
-        File.WriteAllText("app-settings.dat", "CreatedShortcutFileVersion=99" & vbCrLf & "Startup_Minimized=False" & vbCrLf & strSettings)
         Form = New frmMain
         Form.Show()
         Pump(300)
@@ -34,9 +41,10 @@ Public Class MainWindow
         Return until Is Nothing OrElse until()
     End Function
 
+    '終了（ファイル -> 終了）
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not Form.IsDisposed Then Form.mnuFileExit.PerformClick()
-        Pump(200)
+        Pump(2000, Function() Form.IsDisposed)
         Work.Dispose()
     End Sub
 End Class

@@ -15,4 +15,65 @@ Public Class StartTests
             Assert.True(MainWindow.Pump(3000, Function() w.Form.StatusBar1.Panels(1).Text.Contains(modQreki.MyQreki(Now)("十干十二支"))))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Licence_RefusesKeyAndClosesWithoutSaving()
+        Using d As New Dialogs(Dialogs.OnForm(Of frmDlgLisence)(Sub(f)
+                                                                    f.txtKey.Text = "ABCD-EFGH-IJKL-MNOP"
+                                                                    f.btnOK.PerformClick()
+                                                                End Sub),
+                               Dialogs.Answer(DialogResult.OK))
+            Dim w As New MainWindow(bLisence:=False)
+            Assert.True(MainWindow.Pump(5000, Function() w.Form.IsDisposed))
+            Assert.False(modLisence.HasLisence)
+            Assert.Equal({"不正なライセンス キーが入力されました。"}, d.Messages.ToArray())
+            Assert.False(File.Exists("Lisence.dat"))
+            Assert.Equal(0, Directory.GetFiles("Account").Length)
+            w.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Exit_SavesAccountAndBoundsForNextStart()
+        Using server As New Dovecot()
+            Dim work As WorkDir
+            Using w As New MainWindow(server)
+                work = w.Work
+                w.Form.SetBounds(40, 50, 500, 300)
+                MainWindow.Pump(300)
+            End Using
+            g_MailAccountManager = New CMailAccountManager
+            Using w As New MainWindow(work:=work)
+                Assert.Equal(New Rectangle(40, 50, 500, 300), w.Form.Bounds)
+                Assert.Equal("test", g_MailAccountManager.Item(0).Name)
+                Assert.Equal(Dovecot.Password, g_MailAccountManager.Item(0).Password)
+                Assert.Equal(server.Port, g_MailAccountManager.Item(0).Port)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NoAccount_AccountDialogOpensAndCancelEndsProgram()
+        '一つ登録して「さらに登録しますか？」に いいえ
+        Using d As New Dialogs(Dialogs.Answer(DialogResult.OK),
+                               Dialogs.OnForm(Of frmDlgPOPAccount)(Sub(f)
+                                                                       f.txtAccountName.Text = "first"
+                                                                       f.txtHost.Text = "127.0.0.1"
+                                                                       f.btnOK.PerformClick()
+                                                                   End Sub),
+                               Dialogs.Answer(DialogResult.No)),
+              w As New MainWindow()
+            Assert.True(d.Done)
+            Assert.Equal("さらにメールアカウントを登録しますか？", d.Messages(1))
+            Assert.False(w.Form.IsDisposed)
+            Assert.Equal("first", g_MailAccountManager.Item(0).Name)
+            Assert.Equal(1, w.Form.mnuCommandMailCheckAt.MenuItems.Count)
+        End Using
+        '登録せずに閉じると終了する
+        Using d As New Dialogs(Dialogs.Answer(DialogResult.OK), Dialogs.OnForm(Of frmDlgPOPAccount)(Sub(f) f.btnCancel.PerformClick()))
+            Dim w As New MainWindow()
+            Assert.True(MainWindow.Pump(5000, Function() w.Form.IsDisposed))
+            w.Dispose()
+        End Using
+    End Sub
 End Class
