@@ -4,7 +4,7 @@ Public Class CPlaySound
 
     Private Declare Unicode Function waveOutGetNumDevs Lib "winmm.dll" Alias "waveOutGetNumDevs" () As Integer
 
-    Private Declare Unicode Function PlaySound Lib "winmm.dll" Alias "PlaySoundW" (ByVal lpszName As String, ByVal hModule As Integer, ByVal dwFlags As Integer) As Integer
+    Private Declare Unicode Function PlaySound Lib "winmm.dll" Alias "PlaySoundW" (<System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal lpszName As String, ByVal hModule As Integer, ByVal dwFlags As Integer) As Integer
 
     Public Shared Function DeviceCount() As Integer
         Return waveOutGetNumDevs()

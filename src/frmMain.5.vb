@@ -91,8 +91,8 @@ Partial Public Class frmMain
             .BalloonIcon = CNotifyIcon.ENUM_NOTIFYICON_ICONS.NIIF_INFO
             .BalloonTitle = strTitle
             .BalloonSubText = strInfo
-            ' The title is never empty here, so the balloon is always shown.
-            If strTitle <> "" Or strInfo <> "" Then
+            ' The title is never empty here, so the balloon is shown unless the option turns it off.
+            If (strTitle <> "" Or strInfo <> "") And g_AppSettings.NotifyBalloon_Use Then
                 .ShowBalloon()
             End If
         End With

@@ -190,7 +190,8 @@ Public Class frmNotify
             Me.PictureBox1.Image = Nothing
             ' Run image
             ' определяем размер экрана
-            ThisImg = Image.FromFile(Me.PropBackgroundImage)
+            ' Read through File so that Mono maps the backslash path (Image.FromFile does not).
+            ThisImg = Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Me.PropBackgroundImage)))
             Me.PictureBox1.Size = ThisImg.Size
 
             ' All bounds come from the working area of the screen that holds the point (0,0).
@@ -269,7 +270,7 @@ Public Class frmNotify
 
             ' A separate Bitmap is kept for ImageAnimator. PictureBox1.Image is cleared above, so
             ' the Paint handler draws the only picture.
-            m_AnimatedImage = New Bitmap(Me.PropBackgroundImage)
+            m_AnimatedImage = New Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Me.PropBackgroundImage)))
             ImageAnimator.Animate(m_AnimatedImage, New EventHandler(AddressOf Me.OnAnimateFrame))
 
             ' Start relies on this time: the show slide is timed from here, so Init must run just

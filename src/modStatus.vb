@@ -3,6 +3,7 @@ Module modStatus
     Public Sub StatusInfo(ByVal s As String)
         ' Errors are ignored, so calls made before the main form or status bar exists do nothing.
         Try
+            If OnFormThread(AddressOf StatusInfo, s) Then Exit Sub
             g_MainForm.StatusBar1.Panels(0).Text = s
         Catch
         End Try
@@ -10,6 +11,7 @@ Module modStatus
 
     Public Sub StatusSecondInfo(ByVal s As String)
         Try
+            If OnFormThread(AddressOf StatusSecondInfo, s) Then Exit Sub
             g_MainForm.StatusBar1.Panels(1).Text = s
         Catch
         End Try
@@ -19,6 +21,7 @@ Module modStatus
         Dim i As Integer
         Dim ss As String
         Try
+            If OnFormThread(AddressOf Info, s) Then Exit Sub
             Dim astr() = Split(s, vbCrLf)
             For i = 0 To astr.Length - 1
                 Dim a(4) As String
@@ -39,6 +42,15 @@ Module modStatus
         Catch
         End Try
     End Sub
+
+    ''' <summary>
+    ''' POP スレッドからの呼び出しはメインフォームのスレッドで行う（Mono は別スレッドからの描画で止まる）
+    ''' </summary>
+    Private Function OnFormThread(ByVal proc As Action(Of String), ByVal s As String) As Boolean
+        If g_MainForm Is Nothing OrElse Not g_MainForm.InvokeRequired Then Return False
+        g_MainForm.Invoke(proc, s)
+        Return True
+    End Function
 
     Public Sub InfoErr(ByVal s As String)
         Info("Error " + s)

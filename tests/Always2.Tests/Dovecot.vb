@@ -36,7 +36,8 @@ Public Class Dovecot
             "userdb {", "driver = static", "args = uid=dovecot gid=dovecot home=" & Dir & "/mail/%u", "}", ""}))
         Run("chmod", "755 " & Dir)
         Run("chown", "-R dovecot:dovecot " & Path.Combine(Dir, "mail"))
-        Run("dovecot", "-c " & Path.Combine(Dir, "dovecot.conf"))
+        'デーモンが出力を握ったままにならないように
+        Run("sh", "-c ""dovecot -c " & Path.Combine(Dir, "dovecot.conf") & " </dev/null >/dev/null 2>&1""")
         For i As Integer = 1 To 50
             Try
                 Using c As New TcpClient("127.0.0.1", Port)
@@ -56,11 +57,13 @@ Public Class Dovecot
     End Function
 
     '127.0.0.1 の Dovecot を指すアカウント
-    Public Function Account(Optional ByVal strName As String = "test") As CMailAccountManager.CMailAccount
+    Public Function Account(Optional ByVal strName As String = "test",
+                            Optional ByVal nAlgorithm As CMailAccountManager.CMailAccount.ENUM_APOP_ALGORITHM = CMailAccountManager.CMailAccount.ENUM_APOP_ALGORITHM.NONE,
+                            Optional ByVal nMode As CMailAccountManager.CMailAccount.ENUM_MAILCHECK_MODE = CMailAccountManager.CMailAccount.ENUM_MAILCHECK_MODE.LIST,
+                            Optional ByVal strPassword As String = Password) As CMailAccountManager.CMailAccount
         Dim a As New CMailAccountManager.CMailAccount
-        a.SetItems(strName, "127.0.0.1", Port, User, Password, CMailAccountManager.CMailAccount.ENUM_APOP_ALGORITHM.NONE,
-                   CMailAccountManager.CMailAccount.ENUM_MAILCHECK_MODE.LIST, True, New CMailAccountManager.CMailAccount.SMTPAccount)
-        a.SetSystemID("ID" & Port)
+        a.SetItems(strName, "127.0.0.1", Port, User, strPassword, nAlgorithm, nMode, True, New CMailAccountManager.CMailAccount.SMTPAccount)
+        a.SetSystemID("ID" & Port & strName)
         Return a
     End Function
 

@@ -9,7 +9,9 @@ Module Program
     Private m_Passed, m_Failed As Integer
 
     Function Main(ByVal args() As String) As Integer
+        StandIn.Capture()
         Using runner As AssemblyRunner = AssemblyRunner.WithoutAppDomain(GetType(Program).Assembly.Location)
+            runner.OnTestStarting = Sub(i) Console.WriteLine("TEST " & i.TestDisplayName)
             runner.OnTestPassed = Sub(i) Threading.Interlocked.Increment(m_Passed)
             runner.OnTestFailed = Sub(i)
                                       Threading.Interlocked.Increment(m_Failed)
