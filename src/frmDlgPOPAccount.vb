@@ -10,6 +10,13 @@ Public Class frmDlgPOPAccount
 
         ' この呼び出しは Windows フォーム デザイナで必要です。
         InitializeComponent()
+        'ポート番号欄は数字だけ（POP・SMTP）、POP のポート番号欄は入ったときに全選択
+        AddHandler txtPort.KeyPress, AddressOf txtPort_KeyPress
+        AddHandler txtPort.KeyDown, AddressOf txtPort_KeyDown
+        AddHandler txtSMTP_Port.KeyPress, AddressOf txtPort_KeyPress
+        AddHandler txtSMTP_Port.KeyDown, AddressOf txtPort_KeyDown
+        AddHandler txtPort.Enter, AddressOf txtPort_Enter
+        AddHandler TabControl1.SelectedIndexChanged, AddressOf TabControl1_SelectedIndexChanged
     End Sub
 #End Region
 

@@ -13,6 +13,8 @@ Module modSaveSettings
         Dim i As Integer
         Dim str_filename As String
         Try
+            '削除したアカウントの古いファイルが残らないように、先に消しておく
+            If Dir("Account\MailAccount_*.dat") <> "" Then Kill("Account\MailAccount_*.dat")
             For i = 0 To g_MailAccountManager.Count - 1
                 With g_MailAccountManager
                     Dim strPassword As String
@@ -192,9 +194,9 @@ Module modSaveSettings
                                     .SMTP.bEnabled = bValue
 
                                 Case "SMTP_AUTORESPONCE_HEADER"
-                                    .SMTP.Responce.Mail.Header = strValue
+                                    .SMTP.Responce.Mail.Header = DecryptString(strValue, "X")
                                 Case "SMTP_AUTORESPONCE_BODY"
-                                    .SMTP.Responce.Mail.Body = strValue
+                                    .SMTP.Responce.Mail.Body = DecryptString(strValue, "X")
                                 ' Each repeated line appends one condition, in file order,
                                 ' starting from a fresh array on the first one. The text is split
                                 ' at the first ":", so a name cannot contain ":" but a value can.
@@ -251,8 +253,9 @@ Module modSaveSettings
                 AT(strLine, "SMTP_Port", .SMTP.Port)
                 AT(strLine, "SMTP_AutoResponce_Enabled", .SMTP.bEnabled)
 
-                AT(strLine, "SMTP_AutoResponce_Header", .SMTP.Responce.Mail.Header)
-                AT(strLine, "SMTP_AutoResponce_Body", .SMTP.Responce.Mail.Body)
+                '複数行なので、キャッシュのヘッダーと同じく一行にして書く
+                AT(strLine, "SMTP_AutoResponce_Header", EncryptString(.SMTP.Responce.Mail.Header, "X"))
+                AT(strLine, "SMTP_AutoResponce_Body", EncryptString(.SMTP.Responce.Mail.Body, "X"))
                 If Not .SMTP.Responce.ConditionalItems Is Nothing Then
                     Dim j As Integer
                     Dim tmp_with As CMailAccountManager.CMailAccount.AutoResponceAccount.Conditional
