@@ -158,7 +158,8 @@ Public Class frmDlgPOPAccount
         Dim each_mailaddress() As String
         ' Empty lines are skipped, so "a@x" CrLf CrLf "b@y" gives two FROM items. With no address
         ' at all the result is Nothing, not an empty array.
-        each_mailaddress = Split(strText, vbCrLf)
+        ' Mono の複数行テキストボックスでは改行が LF だけなので、どちらでも分ける
+        each_mailaddress = Split(Replace(strText, vbCrLf, vbLf), vbLf)
         For i = 0 To each_mailaddress.Length - 1
             If each_mailaddress(i) = "" Then Continue For
             ' The array grows by one each time and num is the new last index. After two addresses

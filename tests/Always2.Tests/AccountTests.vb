@@ -94,7 +94,7 @@ Public Class AccountTests
                                                                                f.txtSMTP_Host.Text = "smtp.example"
                                                                                f.txtSMTP_UserName.Text = "al"
                                                                                f.txtSMTP_Port.Text = "2525"
-                                                                               f.txtSMTP_Res_If.Text = "boss@example.com" & vbCrLf & "mom@example.com"
+                                                                               f.txtSMTP_Res_If.Text = "boss@example.com" & vbLf & "mom@example.com"     'Mono で Enter を打つと LF
                                                                                f.txtSMTP_Res_MailHeader.Text = "Subject: 留守" & vbCrLf & "X-Auto: 1"
                                                                                f.txtSMTP_Res_MailBody.Text = "不在です。" & vbCrLf & "戻りは月曜です。"
                                                                                Click(f.btnOK)
