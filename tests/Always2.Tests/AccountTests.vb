@@ -4,6 +4,11 @@ Imports MODE = Always2.CMailAccountManager.CMailAccount.ENUM_MAILCHECK_MODE
 
 Public Class AccountTests
 
+    '前のテスト（アカウントなしで終了）が立てたままのフラグ
+    Public Sub New()
+        g_StartupError_NoAccount = False
+    End Sub
+
     'モーダルを開くボタンは、ダイアログに答えるタイマーの外で押す
     Private Shared Sub Click(ByVal b As Button)
         b.BeginInvoke(New MethodInvoker(AddressOf b.PerformClick))
