@@ -48,10 +48,13 @@ Public Class CFileInfo
                 ' SHGFI_ICON plus SHGFI_SMALLICON gives &H101, which requests the small icon
                 ' handle.
                 lngFiInfo = SHGetFileInfoW(strFile, 0, udtFileInf, System.Runtime.InteropServices.Marshal.SizeOf(udtFileInf), SHGFI_ICON + SHGFI_SMALLICON)
-                Dim iconFile As Icon = Icon.FromHandle(udtFileInf.hIcon)
-                oImageList.Images.Add(iconFile)
-                ix = oImageList.Images.Count - 1
-                cleIcons.Add(ix, strExt)
+                'アイコンが得られない（Mono の stand-in は hIcon 0）ときはアイコンなしで一覧に加える
+                If udtFileInf.hIcon <> IntPtr.Zero Then
+                    Dim iconFile As Icon = Icon.FromHandle(udtFileInf.hIcon)
+                    oImageList.Images.Add(iconFile)
+                    ix = oImageList.Images.Count - 1
+                    cleIcons.Add(ix, strExt)
+                End If
             End If
             Dim strStr() As String = Split(strFilePath, "\")
             ' The name is split on "_" into at most 3 parts, and the last part is shown. For

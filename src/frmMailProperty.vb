@@ -52,9 +52,10 @@ Partial Public Class frmMailProperty
 
 
         ' m_FilePath is set only by SetSourceFromFile, so that must run before the form loads or
-        ' the button stays disabled. After SetSourceFromData alone the path is Nothing and
-        ' File.Exists returns False.
-        btnShowMessageSource.Enabled = System.IO.File.Exists(m_FilePath)
+        ' the button stays disabled. After SetSourceFromData alone the path is Nothing and the
+        ' button stays disabled too.
+        ' Mono は \ を含む相対パスを File.Exists で見つけないので、絶対パスにして調べる
+        btnShowMessageSource.Enabled = m_FilePath <> "" AndAlso System.IO.File.Exists(System.IO.Path.GetFullPath(m_FilePath))
     End Sub
 
     Sub SetSourceFromData(ByVal strHeader As String)

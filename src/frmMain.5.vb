@@ -176,10 +176,8 @@ Partial Public Class frmMain
             Catch
             End Try
         Else        '通常時
-            ' Each preview runs on its own thread, because ShowDialog below blocks that thread
-            ' until the window closes.
-            Dim thNewPrvieuWindow As New System.Threading.Thread(AddressOf thNewPreviewWindow)
-            thNewPrvieuWindow.Start()
+            ' Mono のフォームは別スレッドで ShowDialog すると X との通信が止まるので、フォームのスレッドで開く
+            Me.BeginInvoke(New MethodInvoker(AddressOf thNewPreviewWindow))
         End If
 
     End Sub

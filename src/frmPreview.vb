@@ -240,6 +240,9 @@ ByVal lParam As IntPtr) As Integer
         If m_bFormLoaded Then Exit Sub
 
         InitMenus()
+        '保存された文字のサイズと等幅は、既定（中）で上書きする前に読む
+        Dim fSavedSize As Single = g_AppSettings.PreviewWindow_Font.Size
+        mnuViewFontSizeFixed.Checked = g_AppSettings.PreviewWindow_UseFixedFont
         RefreshFont(ENUM_EASY_FONTSIZE.MIDDLE, mnuViewFontSizeFixed.Checked)
 
         Dim mnuAttachItems() As MenuItem = {mnuPopupAttachOpen, mnuPopupAttach1, mnuPopupAttachSaveAs, mnuPopupAttachSaveAll}
@@ -261,7 +264,7 @@ ByVal lParam As IntPtr) As Integer
         Dim i As Integer
         Dim nFontSizeID As ENUM_EASY_FONTSIZE
         For i = 0 To m_FontSizes.Length - 1
-            If g_AppSettings.PreviewWindow_Font.Size = m_FontSizes(i) Then
+            If fSavedSize = m_FontSizes(i) Then
                 Select Case i
                     Case 0
                         nFontSizeID = ENUM_EASY_FONTSIZE.LARGE_MAX
@@ -547,6 +550,11 @@ ByVal lParam As IntPtr) As Integer
         End Sub
 #End Region
 
+    'Mono の ShowDialog は、先に Show して隠したフォーム自身も無効にする（Esc でも閉じない）ので、モーダルで表示されたら有効に戻す
+    Private Sub frmPreview_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.VisibleChanged
+        If Me.Visible AndAlso Me.Modal Then Me.Enabled = True
+    End Sub
+
     Private Sub frmPreview_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Escape Then
             Me.Close()
@@ -753,7 +761,7 @@ ByVal lParam As IntPtr) As Integer
         If strFolder <> "" Then
             Dim P As Integer
             For P = 0 To ListView1.Items.Count - 1
-                FileCopy(CStr(ListView1.Items(P).Tag), strFolder & "\" & System.IO.Path.GetFileName(ListView1.Items(P).Text))
+                FileCopy(CStr(ListView1.Items(P).Tag), strFolder & "\" & ListView1.Items(P).Text.Substring(0, ListView1.Items(P).Text.LastIndexOf("(")))
             Next
         End If
     End Sub
