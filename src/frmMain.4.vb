@@ -198,6 +198,7 @@ Partial Public Class frmMain
         ' SwitchingSortMode.
         Setup_ListViewColumnSort(lvw, modSaveSettings.ConvColumn_NameToKey(lvw.Columns.Item(e.Column).Text), _
             m_ColumnSorter.SwitchingSortMode())
+        Setup_ColumnSortMenuChecked()
 
     End Sub
 #End Region 'カラムヘッダのクリックで並べ替え
@@ -538,9 +539,9 @@ Partial Public Class frmMain
     Sub Setup_ColumnSortKeyMenu()
         Dim nIndex As Integer
 
-        ' The bound comes from the current column settings, not from the old menu array. The Try
-        ' absorbs an empty or shorter old array.
-        For nIndex = 0 To g_AppSettings.MainWindow_Column_Visibles.Length - 1
+        ' The bound comes from the old menu array, so every old item is removed even when fewer
+        ' columns are shown now.
+        For nIndex = 0 To If(m_Menus_ColumnSortKeys Is Nothing, -1, UBound(m_Menus_ColumnSortKeys))
             Try
                 RemoveHandler m_Menus_ColumnSortKeys(nIndex).Click, AddressOf mnuMenus_ColumnSortKey_Click
                 RemoveHandler m_Menus_ColumnSortKeys(nIndex).Select, AddressOf mnuMenus_ColumnSortKey_Select
@@ -696,7 +697,7 @@ Partial Public Class frmMain
         Dim strFile As String
         Dim g As Graphics, b As Image
 
-        strFile = g_AppSettings.MainWindow_MailList_BackgroundImage
+        strFile = If(g_AppSettings.MainWindow_MailList_UseBackgroundImage, g_AppSettings.MainWindow_MailList_BackgroundImage, "")
 
         '順番は　①　画像　②　カラー
 
@@ -708,7 +709,8 @@ Partial Public Class frmMain
         Try
             ' The image is drawn first, then the list background colour is laid over it with
             ' MainWindow_MailList_Back_Alpha.
-            b = Image.FromFile(strFile)
+            'Mono の GDI+ はファイル名で開くと失敗することがあるので、読んだバイトから作る
+            b = New Bitmap(Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(strFile))))
             g = Graphics.FromImage(b)
 
             '余白を考慮してカレントカラーを描画
@@ -716,7 +718,10 @@ Partial Public Class frmMain
                 Color.FromArgb(g_AppSettings.MainWindow_MailList_Back_Color))), _
                 0, 0, b.Width, b.Height)
 
-            b.Save(strTemp)
+            'Mono の GDI+ は \ の入ったパスに保存できないので、ストリームに保存する
+            Using fs As New System.IO.FileStream(strTemp, System.IO.FileMode.Create)
+                b.Save(fs, System.Drawing.Imaging.ImageFormat.Jpeg)
+            End Using
         Catch
             ' Any failure, such as a missing or unreadable image or a Temp folder that cannot be
             ' written, passes an empty path instead.

@@ -511,6 +511,8 @@ Partial Public Class frmMain
 
         If item.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             RefreshToolbar()
+            '作り直したボタンにも「ボタン名」の表示/非表示を合わせる
+            Setup_Toolbar_Text(g_AppSettings.MainWindow_Toolbar_Text_Visible)
         End If
     End Sub
 
