@@ -31,6 +31,7 @@ Partial Public Class frmMain
 
         If objWindow.ShowDialog = DialogResult.OK Then
             m_MailSaveAs_FilePath = objWindow.FileName
+            CFile.DefaultDirectory()
             DoCommand(CPOPSocket.ENUM_ACCESS_COMMAND.OPEN)
         End If
     End Sub
