@@ -48,6 +48,7 @@ Partial Public Class frmMain
         Dim objFrm As New frmMailProperty
         objFrm.SetSourceFromData(strHeader)
         objFrm.ShowDialog()
+        objFrm.Dispose()
     End Sub
 
     Private Sub mnuCommandDeleteMail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCommandDeleteMail.Click

@@ -47,7 +47,9 @@ Partial Public Class frmMain
     '「表示項目の設定」ダイアログ
     Private Sub mnuViewColumnVisible_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewColumnVisible.Click
         Dim dlg As New frmDlgColumnVisibles
-        If dlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim result As DialogResult = dlg.ShowDialog()
+        dlg.Dispose()
+        If result <> DialogResult.OK Then Exit Sub
 
         Setup_ListViewColumn(Me.lvwMail)
         Setup_ListViewColumnSort(Me.lvwMail, g_AppSettings.MainWindow_Column_Sort_Key, g_AppSettings.MainWindow_Column_Sort_Order)
@@ -149,7 +151,9 @@ Partial Public Class frmMain
     '「オプション」ダイアログ。OK なら変更をすぐに反映して保存する
     Private Sub mnuViewSetting_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewSetting.Click
         Dim dlg As New frmDlgSetting
-        If dlg.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim result As DialogResult = dlg.ShowDialog()
+        dlg.Dispose()
+        If result <> DialogResult.OK Then Exit Sub
 
         Setup_ListView()
         Setup_ListViewBackgroundImage()

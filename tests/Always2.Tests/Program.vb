@@ -5,6 +5,7 @@ Imports Xunit.Runners
 ''' プログラム本体と同じく exe として起動する。引数はテストクラス名（省略するとすべて）
 ''' </summary>
 Module Program
+    Private Declare Sub _exit Lib "libc" (ByVal status As Integer)
     Private ReadOnly m_Done As New Threading.ManualResetEvent(False)
     Private m_Passed, m_Failed As Integer
 
@@ -25,6 +26,9 @@ Module Program
             Loop
         End Using
         Console.WriteLine(m_Passed & " passed, " & m_Failed & " failed")
-        Return If(m_Failed = 0 AndAlso m_Passed > 0, 0, 1)
+        Console.Out.Flush()
+        '終了時のファイナライザ（Mono で閉じたプレビューを破棄すると落ちる）を待たずに終える
+        _exit(If(m_Failed = 0 AndAlso m_Passed > 0, 0, 1))
+        Return 1
     End Function
 End Module
