@@ -9,6 +9,8 @@ Partial Public Class frmMain
     Private Sub frmMain_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
         Dim bFirstHide As Boolean
 
+        If m_bShowing Then Exit Sub
+
         If Me.WindowState = System.Windows.Forms.FormWindowState.Minimized Then
 
             '隠す
