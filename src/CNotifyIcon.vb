@@ -202,6 +202,9 @@ Public Class CNotifyIcon
         ' AssignHandle subclasses hWnd, so that WndProc sees TRAY_CALLBACK messages; without it no
         ' mouse or balloon events are raised.
         Me.AssignHandle(hWnd)
+        ' Mono leaves a NativeWindow on a destroyed window's handle, where Control.FromHandle then
+        ' finds it instead of a control: let go of the handle with the window.
+        AddHandler Control.FromHandle(hWnd).HandleDestroyed, Sub() Me.ReleaseHandle()
     End Sub
 
     ''' <summary>

@@ -9,6 +9,8 @@ Public Class CSubclass
 
     Public Sub New(ByVal hWnd As IntPtr)
         Me.AssignHandle(hWnd)
+        'Mono は破棄された窓からサブクラスを外さず、Control.FromHandle がこれを返して落ちるので、自分で外す
+        AddHandler Control.FromHandle(hWnd).HandleDestroyed, Sub() Me.ReleaseHandle()
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)

@@ -610,8 +610,7 @@ Partial Public Class frmMain
 				' Application.Exit.
 				m_Thread_POP.IsBackground = True
 
-				If m_Thread_POP.ThreadState = Threading.ThreadState.Suspended _
-				 Or m_Thread_POP.ThreadState = Threading.ThreadState.SuspendRequested Then
+				If (m_Thread_POP.ThreadState And (Threading.ThreadState.Suspended Or Threading.ThreadState.SuspendRequested)) <> 0 Then
 					m_Thread_POP.Resume()
 				End If
 

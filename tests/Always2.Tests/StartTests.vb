@@ -37,11 +37,19 @@ Public Class StartTests
     Public Sub Exit_SavesAccountAndBoundsForNextStart()
         Using server As New Dovecot()
             Dim work As WorkDir
+            Dim h As IntPtr, th As Threading.Thread
             Using w As New MainWindow(server)
                 work = w.Work
+                w.Run(w.Form.mnuCommandMailCheck)
                 w.Form.SetBounds(40, 50, 500, 300)
                 MainWindow.Pump(300)
+                h = w.Form.Handle
+                th = CType(GetType(frmMain).GetField("m_Thread_POP", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(w.Form), Threading.Thread)
             End Using
+            '終了で POP スレッドが終わり、閉じた窓の handle にはトレイも残らない（Mono の Form.ActiveForm が落ちない）
+            Assert.True(th.Join(3000))
+            Assert.Null(Control.FromHandle(h))
+            Assert.Equal(0, Application.OpenForms.Count)
             g_MailAccountManager = New CMailAccountManager
             Using w As New MainWindow(work:=work)
                 Assert.Equal(New Rectangle(40, 50, 500, 300), w.Form.Bounds)
