@@ -283,6 +283,10 @@ Partial Public Class frmMain
 		mnuPopupMailProperty.Enabled = False
 
 		mnuPopup.Visible = False
+		'Mono は隠したメニューの項目まで隠し、一覧のポップアップに移しても出ないので、項目は見えるままにする
+		For Each item As MenuItem In mnuPopup.MenuItems
+			item.Visible = True
+		Next
 
 
 		' The handler is called directly so the menu state matching the initially selected tab is

@@ -80,7 +80,7 @@ Partial Public Class frmMain
     Private Sub mnuViewShellMailer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuViewShellMailer.Click
         Dim strPath As String = GetMailerShellPath(g_AppSettings.Mailer_CustomPath, "")
         If strPath.StartsWith("mailto:") Then
-            OpenMailto(strPath)
+            ShellOpen(strPath)
         Else
             Process.Start(strPath)
         End If
@@ -119,23 +119,25 @@ Partial Public Class frmMain
         mnuViewShellMailerAndClose.Checked = g_AppSettings.Mailer_ShellAndClose
     End Sub
 
-    Private Sub mnuCommandNewMail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCommandNewMail.Click
-        OpenMailto("mailto:")
+    Private Sub mnuCommandNewMail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCommandNewMail.Click, mnuPopupNewMail.Click
+        ShellOpen("mailto:")
     End Sub
 
     '選択したメールの送信者に返信する
-    Private Sub mnuCommandResponceMail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCommandResponceMail.Click
-        OpenMailto("mailto:" & ListView_SelectedMailGetParam(SelectedList(), "FROM"))
+    Private Sub mnuCommandResponceMail_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCommandResponceMail.Click, mnuPopupResponceMail.Click
+        ShellOpen("mailto:" & ListView_SelectedMailGetParam(SelectedList(), "FROM"))
     End Sub
 
     ''' <summary>
-    ''' mailto: のリンクを標準のメーラーで開く。Mono の Process.Start は関連付けで開けない
-    ''' （xdg-open を探すだけで起動しない）ので、Mono では xdg-open に渡す
+    ''' リンク（mailto: や URL）やファイルを関連付けで開く（mailto: は標準のメーラー）。Mono の Process.Start は
+    ''' 関連付けで開けない（xdg-open を探すだけで起動しない）ので、Mono では xdg-open に渡す
     ''' </summary>
-    Public Sub OpenMailto(ByVal strLink As String)
+    Public Sub ShellOpen(ByVal strLink As String)
         If Type.GetType("Mono.Runtime") Is Nothing Then
             Process.Start(strLink)
         Else
+            'ファイルのパスの \ は MONO_IOMAP が読み替えるだけなので、xdg-open には / で渡す
+            If IO.File.Exists(strLink) Then strLink = strLink.Replace("\", "/")
             Process.Start("xdg-open", """" & strLink & """")
         End If
     End Sub

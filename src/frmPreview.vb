@@ -364,7 +364,7 @@ ByVal lParam As IntPtr) As Integer
 
             If bOpen Then
                 Try
-                    Process.Start(strFileName)
+                    g_MainForm.ShellOpen(strFileName)
                 Catch
                     Try
                         If MsgBox("関連付けられたファイルではないためメモ帳で開きますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Information Or MsgBoxStyle.DefaultButton2) = MsgBoxResult.Yes Then
@@ -586,7 +586,7 @@ ByVal lParam As IntPtr) As Integer
     End Sub
 
     Private Sub RichTextBox1_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkClickedEventArgs) Handles RichTextBox1.LinkClicked
-        Process.Start(e.LinkText)
+        g_MainForm.ShellOpen(e.LinkText)
     End Sub
 
     Private Sub frmPreview_MenuComplete(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.MenuComplete
@@ -859,11 +859,11 @@ ByVal lParam As IntPtr) As Integer
     End Sub
 
     Private Sub mnuFileResponceMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileResponceMail.Click
-        Process.Start("mailto:" & txtFrom.Text)
+        g_MainForm.ShellOpen("mailto:" & txtFrom.Text)
     End Sub
 
     Private Sub mnuFileNewMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileNewMail.Click
-        Process.Start("mailto:")
+        g_MainForm.ShellOpen("mailto:")
     End Sub
 
     Private Structure PAINTSTRUCT

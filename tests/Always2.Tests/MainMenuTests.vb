@@ -41,14 +41,6 @@ Public Class MainMenuTests
         btn.PerformClick()
     End Sub
 
-    '引数を args.txt に書く、メーラーと xdg-open の代わり
-    Private Shared Function FakeProgram(ByVal strDir As String, ByVal strName As String) As String
-        Dim strPath As String = Path.Combine(strDir, strName)
-        File.WriteAllText(strPath, "#!/bin/sh" & vbLf & "echo """ & strName & " $*"" >> " & strDir & "/args.txt" & vbLf)
-        Process.Start("chmod", "+x " & strPath).WaitForExit()
-        Return strPath
-    End Function
-
     <Fact>
     Public Sub MenuHelp_SelectShowsDescriptionAndMenuCompleteClears()
         Using w As New MainWindow(New Dovecot())
@@ -130,19 +122,9 @@ Public Class MainMenuTests
 
     <Fact>
     Public Sub Mailer_StartsChosenMailerAndOpensMailtoLinks()
-        Dim strDir As String = Path.Combine(Path.GetTempPath(), "always2-mailer-" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Directory.CreateDirectory(strDir)
-        Dim strMailer As String = FakeProgram(strDir, "mymailer")
-        FakeProgram(strDir, "xdg-open")
-        Dim strPATH As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", strDir & ":" & strPATH)
-        Dim strArgs As String = Path.Combine(strDir, "args.txt")
-        Dim Calls As Func(Of Integer, String()) = Function(n)
-                                                      MainWindow.Pump(5000, Function() File.Exists(strArgs) AndAlso File.ReadAllLines(strArgs).Length >= n)
-                                                      Return File.ReadAllLines(strArgs)
-                                                  End Function
-
-        Using server As New Dovecot(MailCheckTests.Mail("hi", "hanako@example.com")), w As New MainWindow(server)
+        Using fake As New FakePrograms, server As New Dovecot(MailCheckTests.Mail("hi", "hanako@example.com")), w As New MainWindow(server)
+            Dim strMailer As String = fake.Add("mymailer")
+            Dim Calls As Func(Of Integer, String()) = AddressOf fake.Calls
             w.Run(w.Form.mnuCommandMailCheck)
             '指定のメーラー（ファイルを選ぶダイアログ）
             Using d As New Dialogs(Dialogs.OnForm(Of Form)(Sub(f)
@@ -183,9 +165,14 @@ Public Class MainMenuTests
             Calls(3)
             w.Form.lvwMail.Items(0).Selected = True
             w.Form.mnuCommandResponceMail.PerformClick()
-            Assert.Equal({"mymailer ", "xdg-open mailto:", "xdg-open mailto:", "xdg-open mailto:hanako@example.com"}, Calls(4))
+            Calls(4)
+            '一覧のポップアップ（右クリック）の新規作成と返信も同じ。Mono は隠したメニューの項目を見せない
+            Assert.All(w.Form.lvwMail.ContextMenu.MenuItems.Cast(Of MenuItem), Sub(m) Assert.True(m.Visible))
+            w.Form.mnuPopupNewMail.PerformClick()
+            Calls(5)
+            w.Form.mnuPopupResponceMail.PerformClick()
+            Assert.Equal({"mymailer ", "xdg-open mailto:", "xdg-open mailto:", "xdg-open mailto:hanako@example.com", "xdg-open mailto:", "xdg-open mailto:hanako@example.com"}, Calls(6))
         End Using
-        Environment.SetEnvironmentVariable("PATH", strPATH)
     End Sub
 
     <Fact>
