@@ -395,6 +395,7 @@ Public Class CPOPSocket
                                 End If
                                 If m_Cancelled = True Then GoTo L1_Cancel
                             Next
+                            RenumberCache_Deleted(Account, Delete_MailIndices)
                         End If
                 End Select
                 If nCommand = CPOPSocket.ENUM_ACCESS_COMMAND.CHECK And Not m_IgnoreAutoDeleteMailIndices Is Nothing Then

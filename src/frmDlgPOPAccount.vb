@@ -151,6 +151,10 @@ Public Class frmDlgPOPAccount
     End Function
 #End Region
 
+    Private Shared Function ToCrLf(ByVal s As String) As String
+        Return Replace(Replace(s, vbCrLf, vbLf), vbLf, vbCrLf)
+    End Function
+
 #Region "条件カラム配列を条件配列にする"
     Function ConvTextToCondi(ByVal strText As String) As CMailAccountManager.CMailAccount.AutoResponceAccount.Conditional()
         Dim condi() As CMailAccountManager.CMailAccount.AutoResponceAccount.Conditional = Nothing
@@ -253,9 +257,10 @@ Public Class frmDlgPOPAccount
                     .UserName = Me.txtSMTP_UserName.Text
                     .Port = CInt(Me.txtSMTP_Port.Text)
                     .Responce.ConditionalItems = ConvTextToCondi(Me.txtSMTP_Res_If.Text)
-                    ' Only the header goes through TrimCrLf; the body is stored as typed.
-                    .Responce.Mail.Header = TrimCrLf(Me.txtSMTP_Res_MailHeader.Text)
-                    .Responce.Mail.Body = Me.txtSMTP_Res_MailBody.Text
+                    ' Only the header goes through TrimCrLf; the body is stored as typed, with CRLF line ends
+                    ' (Mono の複数行テキストボックスの改行は LF だけ).
+                    .Responce.Mail.Header = TrimCrLf(ToCrLf(Me.txtSMTP_Res_MailHeader.Text))
+                    .Responce.Mail.Body = ToCrLf(Me.txtSMTP_Res_MailBody.Text)
                 End With
 
             End With

@@ -378,9 +378,9 @@ Partial Public Class frmMain
 #Region "メインウィンドウの位置およびサイズを保持する"
     Sub Save_WindowBounds()
         If WindowState = System.Windows.Forms.FormWindowState.Normal Then
-            ' When Left or Top reads -32768, the stored bounds are reapplied instead of saving
-            ' that position.
-            If Me.Left = -32768 Or Me.Top = -32768 Then
+            ' When Left or Top reads -32768 (Windows), or the window parked at the start is shown
+            ' (Mono reads no such value), the stored bounds are reapplied instead of saving that position.
+            If Me.Left = -32768 Or Me.Top = -32768 Or (m_bUnMove And Me.Visible) Then
                 '隠しウィンドウに対する Left/Top の自動設定
                 '値が不正である場合、一瞬だけ開き幅から計算して自動設定するように変更
 

@@ -240,6 +240,24 @@ Module modMailCache
         Return False
     End Function
 
+    ''' <summary>
+    ''' サーバーがメールを削除した後の番号に合わせて、削除したメール（nDeleted）より後のメールの番号を詰める
+    ''' </summary>
+    Sub RenumberCache_Deleted(ByVal Account As CMailAccountManager.CMailAccount, ByVal nDeleted() As Integer)
+        Dim strFile As String = "Cache\" + Account.SystemID + ".dat"
+        Dim c As CMailHeaderCache
+        ReadMCC(strFile, c)
+        If c Is Nothing OrElse c.Items Is Nothing Then Exit Sub
+
+        For Each item As CMailHeaderCache.Item In c.Items
+            Dim nIndex As Integer = item.MailIndex
+            For Each n As Integer In nDeleted
+                If n < nIndex Then item.MailIndex -= 1
+            Next
+        Next
+        WriteMCC(strFile, c)
+    End Sub
+
     Function FindCache_MailID(ByRef Account As CMailAccountManager.CMailAccount, ByVal strMailID As String, ByRef ret_MailIndex As Integer, ByRef ret_Header As String) As Boolean
         Dim strFileXML As String = "Cache\" + Account.SystemID + ".dat"
 

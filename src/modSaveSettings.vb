@@ -83,8 +83,10 @@ Module modSaveSettings
             If g_MailAccountManager.Count = 0 Then
 
 
-                tmp_DirectoryReader = Dir("Account\MailAccount_*.dat")
-                Do Until tmp_DirectoryReader = ""
+                'Dir() の順（Mono ではディレクトリの順）ではなく、保存した番号の順に読む（アカウントの ID とキャッシュが順に付く）
+                Dim nFile As Integer = 1
+                tmp_DirectoryReader = "MailAccount_1.dat"
+                Do While Dir("Account\" & tmp_DirectoryReader) <> ""
                     Try
                         obj = Nothing
                         mailacc = Nothing
@@ -101,7 +103,8 @@ Module modSaveSettings
                         End If
                     Catch
                     End Try
-                    tmp_DirectoryReader = Dir()
+                    nFile += 1
+                    tmp_DirectoryReader = "MailAccount_" & nFile & ".dat"
                 Loop
 
             End If

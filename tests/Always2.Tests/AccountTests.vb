@@ -78,6 +78,28 @@ Public Class AccountTests
     End Sub
 
     <Fact>
+    Public Sub Accounts_KeepTheirOrderAndSeenMailAcrossRestart()
+        Using server As New Dovecot(MailCheckTests.Mail("seen"))
+            Dim work As WorkDir
+            Dim Names As Func(Of String()) = Function() Enumerable.Range(0, g_MailAccountManager.Count).Select(Function(i) g_MailAccountManager.Item(i).Name).ToArray()
+            '起動ごとに新しいプロセスと同じ乱数の並び（アカウントの ID は読んだ順に付き、キャッシュはその ID の名前）
+            Rnd(-1) : Randomize(1)
+            Using w As New MainWindow(accounts:={server.Account("Home"), server.Account("Work", strPassword:="wrong"), server.Account("Club")})
+                work = w.Work
+                Assert.Equal({"Home", "Work", "Club"}, Names())
+                w.Run(w.Form.mnuCommandMailCheck)
+            End Using
+            g_MailAccountManager = New CMailAccountManager
+            Rnd(-1) : Randomize(1)
+            Using w As New MainWindow(work:=work)
+                Assert.Equal({"Home", "Work", "Club"}, Names())
+                w.Run(w.Form.mnuCommandMailCheck)
+                Assert.Equal({"", ""}, MainWindow.Column(w.Form.lvwMail, "NEW"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Accounts_AfterExitAndRestartAreExactlyThoseLeft()
         Using server As New Dovecot()
             Dim work As WorkDir
@@ -100,8 +122,8 @@ Public Class AccountTests
                                                                                f.txtSMTP_UserName.Text = "al"
                                                                                f.txtSMTP_Port.Text = "2525"
                                                                                f.txtSMTP_Res_If.Text = "boss@example.com" & vbLf & "mom@example.com"     'Mono で Enter を打つと LF
-                                                                               f.txtSMTP_Res_MailHeader.Text = "Subject: 留守" & vbCrLf & "X-Auto: 1"
-                                                                               f.txtSMTP_Res_MailBody.Text = "不在です。" & vbCrLf & "戻りは月曜です。"
+                                                                               f.txtSMTP_Res_MailHeader.Text = "Subject: 留守" & vbLf & "X-Auto: 1"
+                                                                               f.txtSMTP_Res_MailBody.Text = "不在です。" & vbLf & "戻りは月曜です。"
                                                                                Click(f.btnOK)
                                                                            End Sub),
                                        Dialogs.OnForm(Of frmDlgPOPAccountManager)(Sub(f) f.btnOK.PerformClick()))

@@ -61,6 +61,20 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub MinimizedStart_ShowsAtTheSavedBoundsAndThenRecordsMoves()
+        Using w As New MainWindow(New Dovecot(), "Startup_Minimized=True" & vbCrLf & "MainWindow_Bounds_Left=60" & vbCrLf & "MainWindow_Bounds_Top=70" & vbCrLf &
+                                  "MainWindow_Bounds_Width=500" & vbCrLf & "MainWindow_Bounds_Height=300")
+            '画面の外に置いた窓（ウィンドウマネージャーの無い Xvfb では最小化されない）をトレイから表示する
+            w.Form.mnuTasktrayShowAlways2.PerformClick()
+            MainWindow.Pump(300)
+            Assert.Equal(New Rectangle(60, 70, 500, 300), w.Form.Bounds)
+            w.Form.Location = New Point(100, 120)
+            MainWindow.Pump(300)
+            Assert.Equal({100, 120}, {g_AppSettings.MainWindow_Bounds.Left, g_AppSettings.MainWindow_Bounds.Top})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NoAccount_AccountDialogOpensAndCancelEndsProgram()
         '一つ登録して「さらに登録しますか？」に いいえ
         Using d As New Dialogs(Dialogs.Answer(DialogResult.OK),
