@@ -550,11 +550,15 @@ Partial Public Class frmMain
 			Exit Sub
 		End If
 
+		'Mono ではスタートアップのフォルダが "" なので、デスクトップの自動起動のフォルダ（~/.config/autostart）にする
+		Dim strStartup As String = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+		If strStartup = "" Then strStartup = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "autostart")
+
 		Try
 			' Kill raises an error when no file matches the wildcard, so an empty Startup folder
 			' is ignored here. Every Always2*.lnk is removed, not only the one about to be
 			' written.
-			Kill(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\Always2*.lnk")
+			Kill(strStartup & "\Always2*.lnk")
 		Catch
 		End Try
 
@@ -562,7 +566,7 @@ Partial Public Class frmMain
 		v = New nsShellLink.ShellLink
 		v.Unlock("YOUR-SHELLLINK-UNLOCK-KEY")
 		Dim path As String
-		path = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+		path = strStartup
 		path = path & "\"
 		With v
 			.Target = Application.ExecutablePath

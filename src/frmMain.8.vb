@@ -13,12 +13,16 @@ Partial Public Class frmMain
             mnuEasyOptionAutoMailCheckInterval.Select, _
             mnuHelpAbout.Select, mnuHelpSystem.Select, mnuHelpSystemDeleteAllMailCheckCache.Select, mnuHelpRestrictCancellation.Select, _
             mnuTasktrayShowAlways2.Select, mnuTasktrayMailCheckAt.Select, _
-            mnuPopupOpenMail.Select, mnuPopupResponceMail.Select, mnuPopupNewMail.Select, mnuPopupDeleteMail.Select, mnuPopupMailProperty.Select
-        StatusInfo(CType(sender, CIconMenuItem).Description)
+            mnuPopupOpenMail.Select, mnuPopupResponceMail.Select, mnuPopupNewMail.Select, mnuPopupDeleteMail.Select, mnuPopupMailProperty.Select, _
+            mnuFile.Select, mnuFile1.Select, mnuFile2.Select, mnuView.Select, mnuView1.Select, mnuView2.Select, mnuView3.Select, mnuView4.Select, mnuView5.Select, _
+            mnuCommand.Select, mnuCommand1.Select, mnuCommand2.Select, mnuCommand3.Select, mnuEasy.Select, mnuHelp.Select, mnuHelp1.Select, mnuHelp2.Select, _
+            mnuPopup.Select, mnuPopup1.Select, mnuPopup2.Select, mnuPopup3.Select, mnuTasktray.Select
+        '上のメニュー（CIconMenuItem でない）の説明は空
+        StatusInfo(If(TryCast(sender, CIconMenuItem)?.Description, ""))
     End Sub
 
-    'メニューを閉じたら説明を消す
-    Private Sub frmMain_MenuComplete(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MenuComplete
+    'メニューを閉じたら説明を消す（Mono は項目を選ばずに閉じた時の MenuComplete を起こさず、Collapse だけ起こす）
+    Private Sub frmMain_MenuComplete(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MenuComplete, MainMenu1.Collapse
         StatusInfo("")
     End Sub
 #End Region

@@ -306,6 +306,12 @@ Public Class frmNotify
         Me.Hide()
     End Sub
 
+    Protected Overrides ReadOnly Property ShowWithoutActivation As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
     Public Sub Show_NoActive(Optional ByVal bPropSetting As Boolean = False)
         Me.TempSetting_Used = bPropSetting
 
@@ -317,6 +323,11 @@ Public Class frmNotify
         'Показываем форму:
         SetWindowPos(Me.Handle.ToInt32, HWND_TOPMOST, 0, 0, 0, 0, _
                             SWP_NOSIZE Or SWP_NOMOVE Or SWP_NOACTIVATE Or SWP_SHOWWINDOW)
+        'Mono の窓は SetWindowPos では出ないので、フォーム自身で最前面に出す（ShowWithoutActivation でアクティブにしない）
+        If Not Type.GetType("Mono.Runtime") Is Nothing Then
+            Me.TopMost = True
+            Me.Show()
+        End If
 
         ' Отображаем
         Me.Start()

@@ -93,6 +93,8 @@ Public Class MailCheckTests
             Assert.Contains("keybd_event", log)
             Assert.Contains("SetWindowPos", log)
             Assert.False(g_FormNotify.IsDisposed)
+            '通知ウィンドウは Mono ではフォーム自身が最前面に出す
+            Assert.True(g_FormNotify.Visible And g_FormNotify.TopMost)
 
             '同じメールは二度目には新着にならない
             log = StandIn.Lines(Sub()

@@ -50,6 +50,15 @@ Public Class MainMenuTests
             Assert.Equal("選択したメールを削除します", w.Form.StatusBar1.Panels(0).Text)
             GetType(Form).GetMethod("OnMenuComplete", NonPublic).Invoke(w.Form, {EventArgs.Empty})
             Assert.Equal("", w.Form.StatusBar1.Panels(0).Text)
+            'Esc や外のクリックで閉じた時（Mono は Collapse だけ）と、上のメニューや区切りを選んだ時も消える
+            w.Form.mnuViewSetting.PerformSelect()
+            GetType(MainMenu).GetMethod("OnCollapse", NonPublic).Invoke(w.Form.MainMenu1, {EventArgs.Empty})
+            Assert.Equal("", w.Form.StatusBar1.Panels(0).Text)
+            For Each item As MenuItem In {w.Form.mnuFile, w.Form.mnuView3, w.Form.mnuPopup}
+                w.Form.mnuViewSetting.PerformSelect()
+                item.PerformSelect()
+                Assert.Equal("", w.Form.StatusBar1.Panels(0).Text)
+            Next
         End Using
     End Sub
 
@@ -210,6 +219,10 @@ Public Class MainMenuTests
             Send(w.Form, &H216, 0, rc)
             Assert.Equal(0, Marshal.ReadInt32(rc, 0))
             Marshal.FreeHGlobal(rc)
+            'Mono は WM_MOVING を送らないので、動いた後に同じ規則で
+            w.Form.Location = New Point(2, 300)
+            MainWindow.Pump(300)
+            Assert.Equal(New Point(0, 300), w.Form.Location)
         End Using
     End Sub
 

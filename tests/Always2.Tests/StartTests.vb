@@ -75,6 +75,25 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub StartupShortcut_GoesToTheAutostartFolderAndReplacesOldOnes()
+        Dim strConfig As String = Path.Combine(Path.GetTempPath(), "always2-config-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim strAutostart As String = Path.Combine(strConfig, "autostart")
+        Directory.CreateDirectory(strAutostart)
+        File.WriteAllText(Path.Combine(strAutostart, "Always2-old.lnk"), "")
+        Dim strOld As String = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", strConfig)
+        Try
+            Using d As New Dialogs(Dialogs.Answer(DialogResult.Yes)), w As New MainWindow(New Dovecot(), "CreatedShortcutFileVersion=0")
+                Assert.True(MainWindow.Pump(5000, Function() d.Done))
+                Assert.Equal({"Always2.Tests.lnk"}, Directory.GetFiles(strAutostart).Select(AddressOf Path.GetFileName).ToArray())
+                Assert.Contains("Exec=" & Application.ExecutablePath, File.ReadAllText(Path.Combine(strAutostart, "Always2.Tests.lnk")))
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", strOld)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NoAccount_AccountDialogOpensAndCancelEndsProgram()
         '一つ登録して「さらに登録しますか？」に いいえ
         Using d As New Dialogs(Dialogs.Answer(DialogResult.OK),
