@@ -241,7 +241,8 @@ Module modMailCache
     End Function
 
     ''' <summary>
-    ''' サーバーがメールを削除した後の番号に合わせて、削除したメール（nDeleted）より後のメールの番号を詰める
+    ''' サーバーがメールを削除した後の番号に合わせて、削除したメール（nDeleted）より後のメールの番号を詰める。
+    ''' 削除したメールはキャッシュから除く（ヘッダーの無い項目は書かれない）
     ''' </summary>
     Sub RenumberCache_Deleted(ByVal Account As CMailAccountManager.CMailAccount, ByVal nDeleted() As Integer)
         Dim strFile As String = "Cache\" + Account.SystemID + ".dat"
@@ -251,6 +252,7 @@ Module modMailCache
 
         For Each item As CMailHeaderCache.Item In c.Items
             Dim nIndex As Integer = item.MailIndex
+            If Array.IndexOf(nDeleted, nIndex) >= 0 Then item.Header = Nothing
             For Each n As Integer In nDeleted
                 If n < nIndex Then item.MailIndex -= 1
             Next

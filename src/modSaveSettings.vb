@@ -481,7 +481,7 @@ Module modSaveSettings
             Dim strTexts As String
             ReadFile("ignore.dat", strTexts)
             Dim strLines() As String
-            strLines = Split(strTexts, vbNewLine)
+            strLines = Split(Replace(strTexts, vbCrLf, vbLf), vbLf)     'app-settings.dat と同じく LF の行も
 
             ' Every rule from the .dat file goes into one group, because the file stores no group
             ' boundaries or names. A missing or empty file leaves one group with no items.
@@ -579,7 +579,8 @@ Module modSaveSettings
         Dim strTexts As String
         ReadFile("app-settings.dat", strTexts)
         Dim strLines() As String
-        strLines = Split(strTexts, vbNewLine)
+        '手で書き足した行は LF で終わることがある（Linux）。CRLF でだけ分けると前の行の値に続いてしまう
+        strLines = Split(Replace(strTexts, vbCrLf, vbLf), vbLf)
 
         With g_AppSettings
             Dim strValue As String

@@ -52,6 +52,21 @@ Public Class MailCheckTests
     End Sub
 
     <Fact>
+    Public Sub IgnoreRule_AutoDeletesOnlyIgnoredMailReceivedAtLeastTheDelayAgo()
+        Dim Received As Func(Of Integer, String, String) = Function(nDays, strMail) "Received: from mx.example by pop.example; " & Now.AddDays(-nDays).ToString("ddd, d MMM yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & " +0900" & vbCrLf & strMail
+        Using server As New Dovecot(Received(30, Mail("old spam", "spam@junk.example", nDay:=1)), Received(0, Mail("new spam", "spam@junk.example", nDay:=2)), Received(30, Mail("old friend", "bob@example.org", nDay:=3))),
+              w As New MainWindow(server, "Ignore_AutoDeleteMail=True" & vbLf & "Ignore_AutoDeleteMail_DelayDays=15" & vbLf)     'Linux で手で書き足した行
+            g_IgnoreMailConditionalManager.Items(0).Items = {New CIgnoreMailConditionalManager.ItemGroup.Item With {.Name = "FROM", .Value = "spam@junk.example"}}
+            w.Run(w.Form.mnuCommandMailCheck)
+            Assert.Equal({"old friend"}, MainWindow.Column(w.Form.lvwMail, "SUBJECT"))
+            Assert.Contains("DELE 1", w.Form.RichTextBox1.Text)
+            Assert.Equal(2, server.MailCount())
+            w.Run(w.Form.mnuCommandMailCheck)
+            Assert.Equal({"new spam"}, MainWindow.Column(w.Form.lvwIgnore, "SUBJECT"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AccountMenu_ChecksOnlyThatAccount()
         Using a As New Dovecot(Mail("for a")), b As New Dovecot(Mail("for b")),
               w As New MainWindow(accounts:={a.Account("a"), b.Account("b")})
