@@ -468,6 +468,7 @@ Partial Public Class frmMain
 		' Showing the notify form once at an off-screen location creates its window ahead of use
 		' without it appearing on screen.
 		g_FormNotify.Location = New Point(-32767, -32767)
+		g_FormNotify.FormBorderStyle = g_AppSettings.NotifyWindow_BorderStyle
 		g_FormNotify.Show()
 		g_FormNotify.Hide()
 

@@ -185,7 +185,12 @@ Public Class frmNotify
                 Me.TransparencyKey = Nothing
             End If
 
-            Me.FormBorderStyle = Me.PropBorderStyle
+            ' Mono keeps a created window at its old small size after its border changes, so the
+            ' window is made again with the new border.
+            If Me.FormBorderStyle <> Me.PropBorderStyle Then
+                Me.FormBorderStyle = Me.PropBorderStyle
+                Me.RecreateHandle()
+            End If
 
             Me.PictureBox1.Image = Nothing
             ' Run image
@@ -193,6 +198,8 @@ Public Class frmNotify
             ' Read through File so that Mono maps the backslash path (Image.FromFile does not).
             ThisImg = Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Me.PropBackgroundImage)))
             Me.PictureBox1.Size = ThisImg.Size
+            ' The top and left edges shift the picture while sliding; each show starts from 0.
+            Me.PictureBox1.Location = New Point(0, 0)
 
             ' All bounds come from the working area of the screen that holds the point (0,0).
             Dim iScreenWidth As Integer = System.Windows.Forms.Screen.GetWorkingArea(New System.Drawing.Point(0, 0)).Right ' ширина доступной части экрана
@@ -427,6 +434,7 @@ Public Class frmNotify
                         ' Загрузка окончательная
                         Me.m_Flag = ENUM_NOTIFY_FLAG.WAIT
                         Me.Height = Me.m_Max
+                        Me.PictureBox1.Top = 0
                     End If
                 ElseIf m_Flag = ENUM_NOTIFY_FLAG.HIDE Then
                     ' Цикл ухода
@@ -453,6 +461,7 @@ Public Class frmNotify
                         'Загрузка окончательная
                         Me.m_Flag = ENUM_NOTIFY_FLAG.WAIT
                         Me.Width = Me.m_Max
+                        Me.PictureBox1.Left = 0
                     End If
                 ElseIf Me.m_Flag = ENUM_NOTIFY_FLAG.HIDE Then
                     'Цикл ухода

@@ -290,6 +290,41 @@ Public Class MainMenuTests
     End Sub
 
     <Fact>
+    Public Sub NotifyTest_WholePictureAfterTheBorderAndTheEdgeChange()
+        '枠を替えた窓が元の小さな大きさのままになるのはウィンドウマネージャーの下だけ
+        Dim wm As Process = Process.Start(New ProcessStartInfo("openbox") With {.UseShellExecute = False})
+        Threading.Thread.Sleep(1000)
+        Try
+            Using w As New MainWindow(New Dovecot(), "NotifyWindow_BorderStyle=3")
+                Dim size As Size, top, bottom As Point
+                Using d As New Dialogs(Dialogs.OnForm(Of frmDlgSetting)(Sub(f)
+                                                                            f.chkNotifyWnd_AutoShow.CheckState = CheckState.Checked
+                                                                            f.chkNotifyWnd_BorderStyle.Checked = False
+                                                                            f.cbxNotifyWnd_SnapScreen.SelectedIndex = 1
+                                                                            f.txtNotifyWnd_ShowWaitTime.Text = "1"
+                                                                            Press(f.btnNotifyWnd_Show)
+                                                                            MainWindow.Pump(1500)
+                                                                            size = g_FormNotify.Size
+                                                                            top = g_FormNotify.PictureBox1.Location
+                                                                            '上端で隠れた後の下端
+                                                                            MainWindow.Pump(4000, Function() Not g_FormNotify.Visible)
+                                                                            f.cbxNotifyWnd_SnapScreen.SelectedIndex = 3
+                                                                            Press(f.btnNotifyWnd_Show)
+                                                                            MainWindow.Pump(1500)
+                                                                            bottom = g_FormNotify.PictureBox1.Location
+                                                                            f.btnCancel.PerformClick()
+                                                                        End Sub))
+                    w.Form.mnuViewSetting.PerformClick()
+                End Using
+                Assert.Equal(New Size(136, 128), size)
+                Assert.Equal({Point.Empty, Point.Empty}, {top, bottom})
+            End Using
+        Finally
+            wm.Kill()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Toolbar_ButtonsReachTheMenuItems()
         Using server As New Dovecot(MailCheckTests.Mail("tb")), w As New MainWindow(server)
             Dim click As Action(Of Integer) = Sub(n)
