@@ -155,6 +155,8 @@ Partial Public Class frmMain
 		' The tray and popup menus sit hidden in the main menu and only hold items used by the
 		' tray and list.
 		mnuTasktray.Visible = False
+		'Mono は隠したメニューの項目まで隠すので、タスクトレイのメニューに移す項目は見えるままにする
+		mnuTasktrayMailCheckAt.Visible = True
 		MainMenu1.MenuItems.Add(mnuTasktray)
 
 		'ポップアップメール

@@ -30,6 +30,14 @@ ByVal wParam As Int32, ByVal lParam As Int32) As Int32
         Dim Point As New Point
         Dim ret As Int32
 
+        ' Under Mono a ContextMenu has no handle and its items no IDs, so TrackPopupMenu cannot reach
+        ' them: Mono shows the menu at the pointer itself and raises the chosen item's Click.
+        If Not Type.GetType("Mono.Runtime") Is Nothing Then
+            Dim ctl As Control = Control.FromHandle(hWnd)
+            ' While a modal dialog has disabled the window, Mono's menu would take no click and never close.
+            If ctl.Enabled Then Item.Show(ctl, ctl.PointToClient(Cursor.Position))
+            Exit Sub
+        End If
 
         ' GetCursorPos gives screen coordinates, which TrackPopupMenu expects.
         GetCursorPos(Point)

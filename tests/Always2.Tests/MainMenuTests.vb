@@ -199,10 +199,7 @@ Public Class MainMenuTests
                 Assert.True(w.Form.Visible)
             Next
 
-            '右クリックのメニューは stand-in（何も選ばない 0 が届く）。0 では何もしない
-            Dim log As String = StandIn.Lines(Sub() Send(w.NotifyIcon, 1125, 0, New IntPtr(&H204)))
-            Assert.Contains("PostMessageA", log)
-            Assert.Contains("msg=0x112 wParam=0 ", log)
+            'Windows のメニューで何も選ばれなかった時の 0 では何もしない
             Send(w.Form, &H112, 0, IntPtr.Zero)
             'メニューの複製は元の項目を呼ぶ（オプション）
             Using d As New Dialogs(Dialogs.OnForm(Of frmDlgSetting)(Sub(f) f.btnCancel.PerformClick()))
@@ -223,6 +220,30 @@ Public Class MainMenuTests
             w.Form.Location = New Point(2, 300)
             MainWindow.Pump(300)
             Assert.Equal(New Point(0, 300), w.Form.Location)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrayMenu_OpensAtThePointerAndReachesTheAccountItemNotWhileDisabled()
+        Using a As New Dovecot(MailCheckTests.Mail("for a")), b As New Dovecot(MailCheckTests.Mail("for b")),
+              w As New MainWindow(accounts:={a.Account("a"), b.Account("b")}),
+              safety As New Threading.Timer(Sub(o) w.Form.BeginInvoke(New MethodInvoker(Sub() GetType(ContextMenu).GetMethod("Hide", NonPublic).Invoke(Field(Of ContextMenu)(w, "mnuNotifyIcon"), Nothing))), Nothing, 15000, 15000)
+            '（safety：開いたまま残ったメニューは、テストを止めないように 15 秒ごとに閉じる）
+            'モーダルのダイアログが窓を無効にしている間は開かない（Mono のメニューはクリックを受けず閉じない）
+            w.Form.Enabled = False
+            Dim t As Integer = Environment.TickCount
+            Send(w.NotifyIcon, 1125, 0, New IntPtr(&H204))
+            Assert.True(Environment.TickCount - t < 5000, "the menu opened over a disabled window")
+            w.Form.Enabled = True
+
+            'タスクトレイに隠れた時、右ボタンでポインタの位置に開き、X のクリックで 指定してメールチェック -> b を選ぶ
+            w.Form.Hide()
+            Process.Start(New ProcessStartInfo("xdotool", "mousemove 100 100") With {.UseShellExecute = False}).WaitForExit()
+            Using x As Process = Process.Start(New ProcessStartInfo("xdotool", "sleep 1 mousemove 120 164 sleep 0.5 mousemove 295 164 sleep 0.5 mousemove 295 181 sleep 0.5 click 1") With {.UseShellExecute = False})
+                Send(w.NotifyIcon, 1125, 0, New IntPtr(&H204))
+            End Using
+            Assert.True(MainWindow.Pump(20000, Function() w.Form.lvwMail.Items.Count > 0), "no account was checked")
+            Assert.Equal({"for b"}, MainWindow.Column(w.Form.lvwMail, "SUBJECT"))
         End Using
     End Sub
 
