@@ -26,7 +26,7 @@ Public Class CMailAccountManager
         m_Items(n).SetItems(strName, strHost, nPort, strUserName, strPassword, nAlgorithm, nMailCheckMode, bEnabled, clsSMTP)
         ' CreateID runs after the slot is filled, so the array is never Nothing here and the new
         ' entry takes part in the duplicate check.
-        If strID Is Nothing OrElse strID = "" Then m_Items(n).SetSystemID(CreateID())
+        If strID Is Nothing OrElse strID = "" Then m_Items(n).SetSystemID(CreateID()) Else m_Items(n).SetSystemID(strID)
         Return n
     End Function
     ''' <summary>
@@ -40,11 +40,10 @@ Public Class CMailAccountManager
     End Sub
 
     ''' <summary>
-    ''' Reads m_Items.Length directly, so the list must not be empty. FindID_ResultIndex does the
-    ''' same search and returns -1 on an empty list.
+    ''' Returns -1 when no account has the ID, an empty list included, as FindID_ResultIndex does.
     ''' </summary>
     Public Function FindIndexFromSystemID(ByVal strSystemID As String) As Integer
-        For i As Integer = 0 To m_Items.Length - 1
+        For i As Integer = 0 To Count() - 1
             If m_Items(i).SystemID = strSystemID Then
                 Return i
             End If

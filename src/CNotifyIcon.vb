@@ -350,7 +350,7 @@ Public Class CNotifyIcon
     End Function
 
     Public Sub Add()
-        ' Add runs only once; Modify and Delete do nothing until Add has run.
+        ' Add does nothing while the icon is shown; Modify and Delete do nothing until Add has run.
         If Me.m_bAdd = True Then Return
         Update(NIM_ADD)
         ' NIM_SETVERSION needs the icon to exist, so it must follow NIM_ADD. It sends the version
@@ -367,6 +367,7 @@ Public Class CNotifyIcon
     Public Sub Delete()
         If Me.m_bAdd = False Then Return
         Update(NIM_DELETE)
+        Me.m_bAdd = False
     End Sub
 
     Private Sub MySet(ByVal strValue As String, ByRef dest As Byte(), ByVal nDestLength As Integer)

@@ -58,12 +58,12 @@ Public Class CPOPSocket
         MySocket1.Client_Receive(strReceived, strEOF, strWriteFilePath)
         If bIsFileTransfer = False Then
             ret_data = strReceived
-            Info(" > " & strReceived.Substring(0, strReceived.Length - 2).Replace(vbCrLf, vbCrLf & " > "))
+            Info(" > " & strReceived.Substring(0, Math.Max(0, strReceived.Length - 2)).Replace(vbCrLf, vbCrLf & " > "))
             If strReceived <> "" Then
                 If strReceived.Length >= 3 Then
                     If strReceived.Substring(0, 3) = "+OK" Then
                         Return True
-                    ElseIf strReceived.Substring(0, 4) = "-ERR" Then
+                    ElseIf Mid(strReceived, 1, 4) = "-ERR" Then
                         Return False
                     End If
                 End If
@@ -74,7 +74,7 @@ Public Class CPOPSocket
     End Function
     Public Function LoadCach_UIDL(ByRef account As CMailAccountManager.CMailAccount, ByRef ret_UIDL As String) As Boolean
         Dim cFile As New CFile
-        cFile.Open("aaa.uch", CFile.ENUM_ACCESS_MODE.TEXT_READ, CFile.ENUM_ENCODING_NAME.SHIFT_JIS)
+        cFile.Open("Cache\" & account.SystemID & ".uch", CFile.ENUM_ACCESS_MODE.TEXT_READ, CFile.ENUM_ENCODING_NAME.SHIFT_JIS)
         ret_UIDL = ""
         cFile.TextReadAll(ret_UIDL)
         cFile.Close()
@@ -86,7 +86,7 @@ Public Class CPOPSocket
     End Function
     Public Function SaveCach_UIDL(ByRef account As CMailAccountManager.CMailAccount, ByVal strUIDL As String) As Boolean
         Dim cFile As New CFile
-        cFile.Open("aaa.uch", CFile.ENUM_ACCESS_MODE.TEXT_WRITE, CFile.ENUM_ENCODING_NAME.SHIFT_JIS)
+        cFile.Open("Cache\" & account.SystemID & ".uch", CFile.ENUM_ACCESS_MODE.TEXT_WRITE, CFile.ENUM_ENCODING_NAME.SHIFT_JIS)
         cFile.TextWrite(strUIDL)
         cFile.Close()
         Return True

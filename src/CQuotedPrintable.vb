@@ -6,13 +6,14 @@ Friend Class CQuotedPrintable
         For i = 0 To byt.Length - 1
             Dim b As Byte = byt(i)
             Dim ss2 As String
-            If (b >= 33 AndAlso b <= 62) OrElse _
+            ' "=" (61) starts an escape, so it is always encoded itself.
+            If b <> 61 AndAlso ((b >= 33 AndAlso b <= 62) OrElse _
                 (b >= 64 AndAlso b <= 94) OrElse _
                 (b >= 96 AndAlso b <= 126) OrElse _
                 b = 61 OrElse _
                 b = 16 OrElse _
                 b = 19 OrElse _
-                b = 32 Then
+                b = 32) Then
                 ss2 = Chr(byt(i))
             Else
                 ss2 = Hex(byt(i))
@@ -29,8 +30,12 @@ Friend Class CQuotedPrintable
             Else
                 ReDim Preserve lines(lines.Length)
             End If
-            lines(lines.Length - 1) = Mid(ss, 1, 73) & "="
-            ss = Mid(ss, 73 + 1)
+            ' A line never ends inside a three-character escape.
+            Dim nCut As Integer = 73
+            If Mid(ss, 72, 1) = "=" Then nCut = 71
+            If Mid(ss, 73, 1) = "=" Then nCut = 72
+            lines(lines.Length - 1) = Mid(ss, 1, nCut) & "="
+            ss = Mid(ss, nCut + 1)
         Loop
         If lines Is Nothing Then
             ReDim lines(0)
@@ -42,7 +47,7 @@ Friend Class CQuotedPrintable
         Return ss
     End Function
     Public Shared Function Decode(ByVal s As String) As Byte()
-        s = Replace(s, "=" & vbCrLf, vbCrLf)
+        s = Replace(s, "=" & vbCrLf, "")
         Dim parts() As String = Split(s, "=")
         Dim byteArray() As Byte
         Dim i As Integer
@@ -71,6 +76,9 @@ Friend Class CQuotedPrintable
                     byteArray(byteArray.Length - 1) = nextvalue
                     lastPos = 3
                 Catch
+                    ' Not an escape: the "=" and what follows are kept as they are.
+                    partString = "=" & partString
+                    asciiPart = partString
                     lastPos = 1
                 End Try
             End If

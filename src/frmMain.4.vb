@@ -773,6 +773,9 @@ Partial Public Class frmMain
         If m_Thread_POP.ThreadState = Threading.ThreadState.Unstarted Then
             m_Thread_POP.Start()
         Else
+            Do While (m_Thread_POP.ThreadState And Threading.ThreadState.Suspended) = 0
+                Threading.Thread.Sleep(1)
+            Loop
             m_Thread_POP.Resume()
         End If
     End Sub
@@ -790,6 +793,8 @@ Partial Public Class frmMain
         'あらかじめホスト時点での操作（操作とはコマンド、オプション）が定められている場合は処理を行うが、
         'そうでない場合は次へ
         Do
+            ' A refresh is asked for only by the delete of this pass.
+            bRefresh = False
             Select Case POP.AccessCommand
                 Case CPOPSocket.ENUM_ACCESS_COMMAND.CHECK
                     bResult = MailCheck()
@@ -807,10 +812,6 @@ Partial Public Class frmMain
                 _MailCheck()
                 POP.g_DeleteAfterMailCheck = False
             End If
-
-            ' Cleared before the status and progress reset, so DoCommand accepts a new command
-            ' from here on even though this pass has not suspended yet.
-            m_bMailChecking = False
 
             If bResult Then
                 Dim s As String
@@ -841,6 +842,10 @@ Partial Public Class frmMain
 
             ' A timer-started check only protects the pending new-mail ID for that one command.
             m_bMailCheckFromCallTimer = False
+
+            ' Cleared only now, so a new command from DoCommand is not reset above; DoCommand waits
+            ' until the thread has parked before it resumes it.
+            m_bMailChecking = False
 
             ' The thread parks here with every flag already reset, so the next Resume starts a
             ' fresh pass at the top of the loop.

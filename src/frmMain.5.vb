@@ -168,21 +168,24 @@ Partial Public Class frmMain
         m_thNewPreviewWindow_ContentLength = nContentLength
 
         ' When a save-as path is pending, the mail file is copied instead of previewed. The path
-        ' is cleared only when the copy succeeds, and copy errors are ignored.
+        ' is cleared whether the copy succeeds or not, and a failed copy is logged.
         If m_MailSaveAs_FilePath <> "" Then      '添付ファイル保存時
             Try
                 FileCopy(strFilePath, m_MailSaveAs_FilePath)
                 m_MailSaveAs_FilePath = ""
-            Catch
+            Catch ex As Exception
+                m_MailSaveAs_FilePath = ""
+                InfoErr("メールを保存できませんでした: " & ex.Message)
             End Try
         Else        '通常時
             ' Mono のフォームは別スレッドで ShowDialog すると X との通信が止まるので、フォームのスレッドで開く
-            Me.BeginInvoke(New MethodInvoker(AddressOf thNewPreviewWindow))
+            ' The path and length go with the call, so a mail opened meanwhile cannot change them.
+            Me.BeginInvoke(New Action(Of String, Integer)(AddressOf thNewPreviewWindow), strFilePath, nContentLength)
         End If
 
     End Sub
 
-    Public Sub thNewPreviewWindow()
+    Public Sub thNewPreviewWindow(ByVal strFilePath As String, ByVal nContentLength As Integer)
         Dim strSubject As String
         Dim strFrom As String
         Dim strTo As String
@@ -196,7 +199,7 @@ Partial Public Class frmMain
         Dim strEncodedBody As String
         Dim strMailAll As String
 
-        ReadMailFile_WriteAttachmentFiles(m_thNewPreviewWindow_FilePath, strMailAll, strEncodedBody, arrAttachmentFiles)
+        ReadMailFile_WriteAttachmentFiles(strFilePath, strMailAll, strEncodedBody, arrAttachmentFiles)
 
         'View window
         Dim frmNewPreview As New Always2.frmPreview
@@ -221,7 +224,7 @@ Partial Public Class frmMain
         MailHeaderAnalyzer(strMailAll, "TO", strTo)
         MailHeaderAnalyzer(strMailAll, "SUBJECT", strSubject)
 
-        frmNewPreview.ContentLength = m_thNewPreviewWindow_ContentLength
+        frmNewPreview.ContentLength = nContentLength
 
         frmNewPreview.Text = strSubject
 
@@ -241,7 +244,7 @@ Partial Public Class frmMain
             strEncodedBody = strBodyJIS
         End If
 
-        frmNewPreview.SetFilePath(m_thNewPreviewWindow_FilePath)
+        frmNewPreview.SetFilePath(strFilePath)
         frmNewPreview.SetHeaders(strFrom, modString.MyFormatDateTime(dateSent, True, True, True), strTo, strSubject, strImportance)
         frmNewPreview.SetBody(strEncodedBody, True)        '常にJISコード
         frmNewPreview.SetImageFileNames(arrAttachmentFiles)

@@ -208,6 +208,7 @@ Public Class frmNotify
             Dim iScreenLeft As Integer = System.Windows.Forms.Screen.GetWorkingArea(New System.Drawing.Point(0, 0)).Left ' левая теоретическая граница доступной части экрана
             Dim iAreaHeight As Integer = ThisImg.Size.Width ' ширина части консоли
             Dim iAreaWidth As Integer = ThisImg.Size.Height     ' высота части консоли
+            ThisImg.Dispose()
 
             ' The picture is clamped to the working area. A 2000-pixel-wide image on a 1920-wide
             ' area gives 1920.
@@ -277,6 +278,11 @@ Public Class frmNotify
 
             ' A separate Bitmap is kept for ImageAnimator. PictureBox1.Image is cleared above, so
             ' the Paint handler draws the only picture.
+            ' The picture of the last show is taken off the animator and freed first.
+            If Not m_AnimatedImage Is Nothing Then
+                ImageAnimator.StopAnimate(m_AnimatedImage, New EventHandler(AddressOf Me.OnAnimateFrame))
+                m_AnimatedImage.Dispose()
+            End If
             m_AnimatedImage = New Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Me.PropBackgroundImage)))
             ImageAnimator.Animate(m_AnimatedImage, New EventHandler(AddressOf Me.OnAnimateFrame))
 

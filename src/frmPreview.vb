@@ -395,8 +395,8 @@ ByVal lParam As IntPtr) As Integer
         RichTextBox1.Text = strBody
         RichTextBox1.DetectUrls = False
 
-        mnuViewFontSizeMiddle.Checked = True
-        mnuViewHighLight.Checked = True
+        mnuViewFontSizeMiddle.Checked = (m_FontSizeID = ENUM_EASY_FONTSIZE.MIDDLE)
+        If bFirst Then mnuViewHighLight.Checked = True
 
         SetHighlight(mnuViewHighLight.Checked)
     End Sub
@@ -718,7 +718,8 @@ ByVal lParam As IntPtr) As Integer
                 Exit Sub
             Else
                 Dim asciiBytes() As Byte
-                asciiBytes = System.Text.Encoding.ASCII.GetBytes(m_Body)
+                ' The mail file is read as Shift_JIS, so this gives back its bytes.
+                asciiBytes = System.Text.Encoding.GetEncoding("SHIFT_JIS").GetBytes(m_Body)
                 Dim strText As String
                 strText = System.Text.Encoding.GetEncoding(f.Number).GetString(asciiBytes)
                 SetBody(strText, False)

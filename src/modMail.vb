@@ -32,6 +32,8 @@ Module modMail
                         If FieldName = "FROM" OrElse _
                            FieldName = "SUBJECT" Then
                             '>>>ヘッダーを変数に格納
+                            HeaderValue = ""
+                            TargetFieldStr = ""
                             modMail.MailHeaderAnalyzer(strMailHeader:=  strMailHeader,
                                                        strPropertyName:=.Items(i).Items(j).Name,
                                                        ret_str1:=      HeaderValue,
@@ -70,7 +72,7 @@ Module modMail
         '>>>メールデータをヘッダーと本文に分割する
         Dim fix_MailHeader As String
         Dim fix_MailBody As String
-        FixMail(strMailMessage, fix_MailHeader, fix_MailBody)
+        FixMail = FixMail(strMailMessage, fix_MailHeader, fix_MailBody)
         ' If the split fails, both parts stay Nothing and ret_MailMessage is just the CRLF CRLF
         ' separator.
         ret_MailMessage = fix_MailHeader & vbCrLf & vbCrLf & fix_MailBody
@@ -398,7 +400,7 @@ Module modMail
 
                                             ret_str1 = ary_priority(CType(strValue, Integer))
                                             ret_int1 = CType(strValue, Integer)
-                                        Case "HIGHT"
+                                        Case "HIGHT", "HIGH"
                                             ret_str1 = ary_priority(1)
                                             ret_int1 = 1
                                         Case "NORMAL"
@@ -533,6 +535,9 @@ Module modMail
     Public Function ConvDateFromRFC1123_2(ByVal strDate As String) As DateTime
         Dim format As String
 
+        ' A bare GMT zone is the zero offset.
+        strDate = Trim(strDate)
+        If strDate.EndsWith(" GMT") Then strDate = strDate.Substring(0, strDate.Length - 3) & "+0000"
         ' Removing GMT, JST and the brackets turns "... +0900 (JST)" into "... +0900", so only the
         ' numeric offset is left for zzz.
         strDate = Replace(strDate, "GMT", "")
@@ -697,6 +702,11 @@ Module modMail
 
         Dim text_bodyTemp As String
         Dim text_Decoded As String
+        ' Keeps the bytes of a character split across encoded lines until the rest arrives.
+        Dim textDecoder As System.Text.Decoder = System.Text.Encoding.UTF8.GetDecoder()
+        Dim chars() As Char
+        ' A 7bit or 8bit attachment line after the first is written after a line break.
+        Dim blnFirstLine As Boolean
 
         ' With no path the ByRef outputs are left untouched.
         If strMailFilePath Is Nothing Then Return
@@ -767,13 +777,13 @@ Module modMail
                         tmp2 = 1
                     Else
                         '改行で区切られた一行をデータとして処理する
-                        If tmp2 = 2 AndAlso result <> "" Then
+                        If tmp2 = 2 AndAlso (result <> "" OrElse blnIsAttachment) Then
                             'データ部分
 
                             If UCase(str_ContentTransferEncoding) = "BASE64" Then
                                 ' Each base64 line is decoded on its own, and a line that fails to
-                                ' decode is dropped. Empty lines in the data state are skipped, so
-                                ' blank lines of a text body never reach ret_Body.
+                                ' decode is dropped. A text body's line breaks are in its data, and
+                                ' textDecoder joins a character split across lines.
                                 Try
                                     'base64をデコードする
                                     AttachmentData = System.Convert.FromBase64String(result)
@@ -783,9 +793,11 @@ Module modMail
                                     Else
                                         ' Text parts are decoded as UTF-8 whatever charset their
                                         ' header names.
-                                        text_Decoded = System.Text.Encoding.UTF8.GetString(AttachmentData)
+                                        ReDim chars(textDecoder.GetCharCount(AttachmentData, 0, AttachmentData.Length) - 1)
+                                        textDecoder.GetChars(AttachmentData, 0, AttachmentData.Length, chars, 0)
+                                        text_Decoded = New String(chars)
                                         '本文に追加する
-                                        ret_Body = ret_Body & text_Decoded & vbCrLf
+                                        ret_Body = ret_Body & text_Decoded
                                     End If
                                 Catch
                                 End Try
@@ -797,9 +809,11 @@ Module modMail
                                     If blnIsAttachment Then
                                         diskTo.BinaryWriteAppend(AttachmentData)
                                     Else
-                                        text_Decoded = System.Text.Encoding.UTF8.GetString(AttachmentData)
-                                        '本文に追加する
-                                        ret_Body = ret_Body & text_Decoded & vbCrLf
+                                        ReDim chars(textDecoder.GetCharCount(AttachmentData, 0, AttachmentData.Length) - 1)
+                                        textDecoder.GetChars(AttachmentData, 0, AttachmentData.Length, chars, 0)
+                                        text_Decoded = New String(chars)
+                                        '本文に追加する（行末の = は改行ではない）
+                                        ret_Body = ret_Body & text_Decoded & If(result.EndsWith("="), "", vbCrLf)
                                     End If
                                 Catch
                                 End Try
@@ -807,8 +821,9 @@ Module modMail
                                 Try
                                     text_Decoded = ""
                                     If blnIsAttachment Then
-                                        toJIS(result, AttachmentData)
+                                        toJIS(If(blnFirstLine, "", vbCrLf) & result, AttachmentData)
                                         diskTo.BinaryWriteAppend(AttachmentData)
+                                        blnFirstLine = False
                                     Else
                                         toJIS(result, text_Decoded)
                                         '本文に追加する
@@ -820,8 +835,10 @@ Module modMail
                                 Try
                                     If blnIsAttachment Then
 
-                                        AttachmentData = System.Text.Encoding.UTF8.GetBytes(result)
+                                        ' The file was read as Shift_JIS, so this gives back its bytes.
+                                        AttachmentData = System.Text.Encoding.GetEncoding("SHIFT_JIS").GetBytes(If(blnFirstLine, "", vbCrLf) & result)
                                         diskTo.BinaryWriteAppend(AttachmentData)
+                                        blnFirstLine = False
 
                                     Else
                                         ret_Body = ret_Body & result & vbCrLf
@@ -847,6 +864,8 @@ Module modMail
                             str_ContentTransferEncoding = UCase(Trim(str_ContentTransferEncoding))
 
                             blnHasFileName = False
+                            str_FileName = ""
+                            textDecoder.Reset()
 
                             '>>>Content-Type
                             MailHeaderAnalyzer(text_bodyTemp, _
@@ -894,7 +913,7 @@ Module modMail
                                         For i = 0 To ret_AttachmentFileNames.Length - 1
                                             '>>>同じファイル名が存在しなかった場合
                                             '>>>同じファイル名が存在する場合は新規作成する
-                                            If Not ret_AttachmentFileNames(i) = str_FileName Then
+                                            If Not ret_AttachmentFileNames(i) = str_Time & "_" & tmp.ToString & "_" & str_FileName Then
                                                 nUnmatch += 1
                                             End If
                                         Next
@@ -920,6 +939,7 @@ Module modMail
                                        ret_AttachmentFileNames.Length > 0 AndAlso _
                                        Not ret_AttachmentFileNames(n) = "" Then
                                     blnIsAttachment = True
+                                    blnFirstLine = True
                                     ' The path is relative, so the file goes to Temp under the
                                     ' current working directory.
                                     diskTo.Open("Temp\" & ret_AttachmentFileNames(n), _

@@ -7,14 +7,13 @@ Module modSaveSettings
     ''' <summary>
     ''' Writes each account to its own file, MailAccount_1.dat for index 0, MailAccount_2.dat for
     ''' index 1, and so on. The password is encrypted only for the write and then restored, so the
-    ''' account objects in memory keep plain text.
+    ''' account objects in memory keep plain text. Returns False when a file could not be written.
     ''' </summary>
     Public Function SaveMailAccount() As Boolean
         Dim i As Integer
         Dim str_filename As String
+        Dim bSaved As Boolean = True
         Try
-            '削除したアカウントの古いファイルが残らないように、先に消しておく
-            If Dir("Account\MailAccount_*.dat") <> "" Then Kill("Account\MailAccount_*.dat")
             For i = 0 To g_MailAccountManager.Count - 1
                 With g_MailAccountManager
                     Dim strPassword As String
@@ -22,17 +21,27 @@ Module modSaveSettings
                     .Item(i).Password = EncryptString(strPassword, "ENCRYPTION_KEY_PLACEHOLDER")
 
                     str_filename = "Account\MailAccount_" & CStr(i + 1) & ".dat"
-                    SaveMailAccount_Version2(str_filename, .Item(i))
+                    bSaved = SaveMailAccount_Version2(str_filename, .Item(i)) And bSaved
 
                     .Item(i).Password = strPassword
                 End With
             Next
+            '削除したアカウントの古いファイルが残らないように、続きの番号のファイルを消す
+            i = g_MailAccountManager.Count + 1
+            Do While Dir("Account\MailAccount_" & CStr(i) & ".dat") <> ""
+                Kill("Account\MailAccount_" & CStr(i) & ".dat")
+                i += 1
+            Loop
             ' Deleting the old XML files is what makes LoadMailAccount use the .dat files from now
-            ' on, since it only reads them when no XML account loads. A failed delete is ignored.
-            Try
-                Kill("Account\*.xml")
-            Catch
-            End Try
+            ' on, since it only reads them when no XML account loads. They stay when a .dat file
+            ' could not be written, and a failed delete is ignored.
+            If bSaved Then
+                Try
+                    Kill("Account\*.xml")
+                Catch
+                End Try
+            End If
+            Return bSaved
         Catch ex As Exception
         End Try
     End Function
@@ -235,7 +244,7 @@ Module modSaveSettings
     ''' accepts only 2.0 from .dat files. The whole file is replaced. Any failure is swallowed, and
     ''' nothing is written.
     ''' </summary>
-    Public Sub SaveMailAccount_Version2(ByVal strFile As String, ByVal c As CMailAccountManager.CMailAccount)
+    Public Function SaveMailAccount_Version2(ByVal strFile As String, ByVal c As CMailAccountManager.CMailAccount) As Boolean
         Dim strLine As String
         strLine = ""
         Try
@@ -268,10 +277,10 @@ Module modSaveSettings
                     Next
                 End If
             End With
-            WriteFile(strFile, strLine)
+            Return WriteFile(strFile, strLine)
         Catch
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' The XML file is removed first because LoadSetting prefers it whenever it exists. Leaving it
@@ -548,9 +557,10 @@ Module modSaveSettings
                 Next
             End If
         End With
-        WriteFile("ignore.dat", strLine)
+        If Not WriteFile("ignore.dat", strLine) Then Exit Sub
 
-        ' Removing the XML file makes the next load read ignore.dat. A failed delete is ignored.
+        ' Removing the XML file makes the next load read ignore.dat once it is written. A failed
+        ' delete is ignored.
         Try
             Kill("ignore.imc.xml")
         Catch

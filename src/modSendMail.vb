@@ -18,18 +18,17 @@ Module modSendMail
 
         ''''''''''''''''''' Get header & body '''''''''''''''''''''
         Dim s = Split(strMailMessage, vbCrLf & vbCrLf, 2)
-        ' Without a blank line between header and body, Split returns one element and s(1) throws
-        ' here, outside the Try below.
+        ' Without a blank line between header and body, the message is all header.
         Dim strHeadersJis As String = s(0)
-        ' A line holding only "." would end the DATA phase early, so it is sent as ".." and is
-        ' still read as a single dot.
-        Dim strBodyJis As String = Replace(s(1), vbCrLf & "." & vbCrLf, vbCrLf & ".." & vbCrLf)
+        ' Every line that starts with "." gets one more, so no line ends the DATA phase early and
+        ' the server, which takes off the first dot, reads the line as written.
+        Dim strBodyJis As String = Mid(Replace(vbCrLf & If(s.Length = 2, s(1), ""), vbCrLf & ".", vbCrLf & ".."), 3)
 
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         ''''''''''''''''' ヘッダ(JIS)を1行に変換 '''''''''''''''''
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-        strHeadersJis = Replace(strHeadersJis, vbCrLf & vbTab, "", 1, -1)
-        strHeadersJis = Replace(strHeadersJis, vbCrLf & " ", "", 1, -1)
+        strHeadersJis = Replace(strHeadersJis, vbCrLf & vbTab, " ", 1, -1)
+        strHeadersJis = Replace(strHeadersJis, vbCrLf & " ", " ", 1, -1)
 
         Dim s1() As String
         Dim s2() As String
@@ -42,8 +41,8 @@ Module modSendMail
 
         For i = 0 To s1.Length - 1
             s2 = Split(s1(i), ":", 2)
-            ' A field line without a colon leaves s2 with one element, and s2(1) throws.
-            strTarget = Trim(s2(1))
+            ' A line without a colon has no value and is left out like an empty field.
+            strTarget = If(s2.Length = 2, Trim(s2(1)), "")
 
             If UCase(s2(0)) = "TO" Then
                 bFoundToTag = True
@@ -104,7 +103,7 @@ Module modSendMail
         ret_Result = strToHeader2
         ' ret_Result is filled before this point, so the composed message is returned even when
         ' nothing is sent.
-        If bResultOnly Then Return SENDMAIL_RESULTS.SUCCESS
+        If bResultOnly Then Site1.Close() : Return SENDMAIL_RESULTS.SUCCESS
 
 
         Try
@@ -148,6 +147,7 @@ Module modSendMail
         Catch
             ' Recv and Send catch their own errors, so mostly failures in Connect or GetStream end
             ' here.
+            Site1.Close()
             Return SENDMAIL_RESULTS.FAILED_CONNECT
         End Try
 
@@ -161,10 +161,18 @@ Module modSendMail
         Try
             iStream = tcp.GetStream()
             Dim b(tcp.ReceiveBufferSize - 1) As Byte
-            iStream.Read(b, 0, tcp.ReceiveBufferSize)
-
-            ' The whole buffer is decoded, including unused zero bytes after the reply.
-            ret_Responce = System.Text.Encoding.UTF8.GetString(b)
+            Dim nRead As Integer = 0
+            Dim lines() As String
+            ret_Responce = ""
+            ' Reads until the reply's last line ("250 OK", not "250-...") has come whole, however
+            ' many lines and segments it takes.
+            Do
+                Dim nLength As Integer = iStream.Read(b, nRead, b.Length - nRead)
+                If nLength = 0 Then Exit Do
+                nRead += nLength
+                ret_Responce = System.Text.Encoding.UTF8.GetString(b, 0, nRead)
+                lines = Split(ret_Responce, vbCrLf)
+            Loop Until ret_Responce.EndsWith(vbCrLf) AndAlso Mid(lines(lines.Length - 2), 4, 1) <> "-"
 
             s = " > " & ret_Responce.Substring(0, ret_Responce.Length - 2).Replace(vbCrLf, vbCrLf & " > ")
             Info(s)

@@ -1,15 +1,18 @@
 Module modXMLWriteFile
 
     ''' <summary>
-    ''' FileMode.Create overwrites an existing file. Errors are shown in a message box, not thrown.
+    ''' The whole file is made in memory first, so a failed serialization leaves an existing file
+    ''' as it was. FileMode.Create then overwrites it. Errors are shown in a message box, not thrown.
     ''' </summary>
     Public Sub XMLWriteFile(ByVal strFilePath As String, ByVal c As Object, ByVal t As Type)
         Dim fs As IO.FileStream
 
         Try
             Dim ser As New System.Xml.Serialization.XmlSerializer(t)
+            Dim ms As New IO.MemoryStream
+            ser.Serialize(ms, c)
             fs = New IO.FileStream(strFilePath, IO.FileMode.Create)
-            ser.Serialize(fs, c)
+            ms.WriteTo(fs)
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical)
         End Try

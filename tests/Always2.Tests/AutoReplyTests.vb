@@ -87,4 +87,44 @@ Public Class AutoReplyTests
             Assert.Equal({"question", "next"}, MainWindow.Column(w.Form.lvwMail, "SUBJECT"))
         End Using
     End Sub
+
+    'SMTP の返答は複数行でも、分かれて届いても一つとして読み、本文の "." で始まる行は "." を重ねて送る
+    <Fact>
+    Public Sub Sendmail_ReadsWholeMultiLineRepliesAndDotStuffsTheBody()
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Dim data As New List(Of String)
+        Dim th As New Threading.Thread(Sub()
+                                           Using c As TcpClient = l.AcceptTcpClient(), r As New StreamReader(c.GetStream()), wr As New StreamWriter(c.GetStream())
+                                               wr.NewLine = vbCrLf
+                                               wr.AutoFlush = True
+                                               wr.WriteLine("220-smtp.example")
+                                               Threading.Thread.Sleep(300)
+                                               wr.WriteLine("220 ready")
+                                               Dim s As String = r.ReadLine()
+                                               Do Until s Is Nothing OrElse s = "QUIT"
+                                                   If s = "DATA" Then
+                                                       wr.WriteLine("354 go on")
+                                                       s = r.ReadLine()
+                                                       Do Until s = "."
+                                                           data.Add(s)
+                                                           s = r.ReadLine()
+                                                       Loop
+                                                   End If
+                                                   wr.WriteLine("250 ok")
+                                                   s = r.ReadLine()
+                                               Loop
+                                               wr.WriteLine("221 bye")
+                                           End Using
+                                       End Sub)
+        th.Start()
+        Dim result As SENDMAIL_RESULTS = Sendmail("127.0.0.1", "always2", "alice@example.com", "taro@example.com",
+                                                  "Subject: dots" & vbCrLf & vbCrLf & ".first" & vbCrLf & ".." & vbCrLf & "." & vbCrLf & "." & vbCrLf & "last", CType(l.LocalEndpoint, IPEndPoint).Port)
+        th.Join(5000)
+        l.Stop()
+        Assert.Equal(SENDMAIL_RESULTS.SUCCESS, result)
+        Assert.Equal({"..first", "...", "..", "..", "last"}, data.Skip(data.IndexOf("") + 1).ToArray())
+        'ヘッダーだけのメール
+        Assert.Equal(SENDMAIL_RESULTS.SUCCESS, Sendmail("127.0.0.1", "always2", "alice@example.com", "taro@example.com", "Subject: no body", bResultOnly:=True))
+    End Sub
 End Class

@@ -101,4 +101,53 @@ Public Class CoreTests
         Assert.False(s.Connect("127.0.0.1", 1))
         s.Close()
     End Sub
+
+    <Fact>
+    Public Sub QuotedPrintable_RoundTripsEqualsSignsAndLongLines()
+        Dim data As New List(Of Byte)(Text.Encoding.ASCII.GetBytes("a=b c"))
+        For i As Integer = 0 To 99
+            data.Add(CByte(If(i Mod 3 = 0, 200 + i Mod 50, 65 + i Mod 26)))
+        Next
+        Dim s As String = CQuotedPrintable.Encode(data.ToArray())
+        Assert.Contains("=" & vbCrLf, s)
+        Assert.Equal(data.ToArray(), CQuotedPrintable.Decode(s))
+    End Sub
+
+    <Fact>
+    Public Sub MailText_BareGmtDateAndFixMailResult()
+        Assert.Equal(New DateTime(2006, 5, 12, 8, 24, 40, DateTimeKind.Utc), ConvDateFromRFC1123_2("Fri, 12 May 2006 08:24:40 GMT").ToUniversalTime())
+        Assert.Equal(New DateTime(2006, 5, 11, 23, 24, 40, DateTimeKind.Utc), ConvDateFromRFC1123_2("Fri, 12 May 2006 08:24:40 +0900 (JST)").ToUniversalTime())
+        Dim ret As String = Nothing
+        Assert.True(FixMail("Subject: x" & vbCrLf & vbCrLf & "body" & vbCrLf, ret))
+    End Sub
+
+    <Fact>
+    Public Sub AccountCopy_KeepsItsIDAndUidlCacheIsPerAccount()
+        Using wd As New WorkDir
+            Dim accounts As New CMailAccountManager
+            Dim a As New CMailAccountManager.CMailAccount
+            a.SetSystemID("A1")
+            accounts.Add(a)
+            Assert.Equal(0, accounts.FindIndexFromSystemID("A1"))
+            Dim b As New CMailAccountManager.CMailAccount
+            b.SetSystemID("B2")
+            Dim pop As New CPOPSocket
+            pop.SaveCach_UIDL(a, "uidl-a")
+            pop.SaveCach_UIDL(b, "uidl-b")
+            Dim ret As String = Nothing
+            Assert.True(pop.LoadCach_UIDL(a, ret))
+            Assert.Equal("uidl-a", ret)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NotifyIcon_AddAfterDeleteShowsItAgain()
+        Dim icon As New CNotifyIcon(New Form().Handle, CNotifyIcon.ENUM_CHARCTERSET.UNICODE)
+        icon.Add()
+        Dim log As String = StandIn.Lines(Sub()
+                                              icon.Delete()
+                                              icon.Add()
+                                          End Sub)
+        Assert.Contains("NIM_ADD", log)
+    End Sub
 End Class

@@ -40,9 +40,11 @@ Public Class MailCheckTests
 
     <Fact>
     Public Sub IgnoreRule_MovesMailToIgnoreListAndAutoDeletesOldOnes()
-        Using server As New Dovecot(Mail("hello"), Mail("cheap spam offer")),
+        '差出人の名前に "spam" があっても、件名の条件は件名だけを見る
+        Using server As New Dovecot(Mail("hello", "=?ISO-2022-JP?B?" & Convert.ToBase64String(ToJISW_Bytes("spam太郎")) & "?= <taro@example.com>"), Mail("cheap spam offer")),
               w As New MainWindow(server, "Ignore_AutoDeleteMail=True" & vbCrLf & "Ignore_AutoDeleteMail_DelayDays=0")
-            g_IgnoreMailConditionalManager.Items(0).Items = {New CIgnoreMailConditionalManager.ItemGroup.Item With {.Name = "SUBJECT", .Value = "spam"}}
+            g_IgnoreMailConditionalManager.Items(0).Items = {New CIgnoreMailConditionalManager.ItemGroup.Item With {.Name = "FROM", .Value = "nobody@none.example"},
+                                                             New CIgnoreMailConditionalManager.ItemGroup.Item With {.Name = "SUBJECT", .Value = "spam"}}
             w.Run(w.Form.mnuCommandMailCheck)
             Assert.Equal({"hello"}, MainWindow.Column(w.Form.lvwMail, "SUBJECT"))
             Assert.Equal({"cheap spam offer"}, MainWindow.Column(w.Form.lvwIgnore, "SUBJECT"))
@@ -63,6 +65,26 @@ Public Class MailCheckTests
             Assert.Equal(2, server.MailCount())
             w.Run(w.Form.mnuCommandMailCheck)
             Assert.Equal({"new spam"}, MainWindow.Column(w.Form.lvwIgnore, "SUBJECT"))
+        End Using
+    End Sub
+
+    'チェックの後始末の途中（最後のログの後）に出たコマンドで、POP スレッドが止まったままにならない
+    <Fact>
+    Public Sub Command_GivenWhileTheLastOneIsEnding_LeavesTheNextOneWorking()
+        Using server As New Dovecot(Mail("twice")), w As New MainWindow(server)
+            Dim bSent As Boolean
+            AddHandler w.Form.RichTextBox1.TextChanged, Sub()
+                                                            If bSent OrElse Not w.Form.RichTextBox1.Text.Contains("処理は正常に終了しました") Then Return
+                                                            bSent = True
+                                                            w.Form.BeginInvoke(New MethodInvoker(Sub()
+                                                                                                     Threading.Thread.Sleep(300)
+                                                                                                     w.Form.DoCommand(CPOPSocket.ENUM_ACCESS_COMMAND.CHECK)
+                                                                                                 End Sub))
+                                                        End Sub
+            w.Run(w.Form.mnuCommandMailCheck)
+            Assert.True(bSent)
+            w.Run(w.Form.mnuCommandMailCheck)
+            Assert.Equal({"twice"}, MainWindow.Column(w.Form.lvwMail, "SUBJECT"))
         End Using
     End Sub
 
