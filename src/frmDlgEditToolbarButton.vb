@@ -42,6 +42,8 @@ Public Class frmDlgEditToolbarButton
                 intImage = g_AppSettings.MainWindow_Toolbar_Buttons(lngIndex)
                 strText = g_MainForm.g_ToolbarButtonNames(intImage)
             Catch
+                ' A saved index with no button name is left out.
+                Continue For
             End Try
             If strText = "" Then
                 strText = "(区切り)"

@@ -31,6 +31,7 @@ Public Class frmDlgPOPAccount
 #Region "変数"
     Private m_Password As String
     Private m_bEdit As Boolean          '編集モードはTrue, 新規作成モードはFalse
+    Private m_EditName As String        '編集するアカウントの元の名前
 #End Region
 
 #Region "デフォルト設定"
@@ -97,6 +98,7 @@ Public Class frmDlgPOPAccount
         'アカウントからデータを取得
         With Account
             Me.txtAccountName.Text = .Name
+            m_EditName = .Name
             Me.txtHost.Text = .Host
             Me.txtUserName.Text = .UserName
             ' The stored password stays in m_Password and the box only shows MURIMURI, so the real
@@ -211,8 +213,8 @@ Public Class frmDlgPOPAccount
                 Exit Sub
             End If
 
-            ' The duplicate-name check runs only when creating, not when editing.
-            If Not m_bEdit Then
+            ' The duplicate-name check runs when creating, and when editing changes the name.
+            If Not m_bEdit OrElse Me.txtAccountName.Text <> m_EditName Then
                 'アカウント=既存のアカウントのとき重複エラー
                 Dim i As Integer
                 For i = 0 To g_MailAccountManager.Count - 1

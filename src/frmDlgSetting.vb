@@ -777,11 +777,14 @@ Public Class frmDlgSetting
 
       rectSrc = New Rectangle(0, 0, rawImg.Width, rawImg.Height)
       g.DrawImage(rawImg, rectDest, rectSrc, GraphicsUnit.Pixel)
+      rawImg.Dispose()
       ' Scales the slider to 0..255; with Maximum 255 this is the slider value itself, and a value
       ' of 128 lays the background colour at about half opacity over the image.
       a = CType((TrackBar1.Value / TrackBar1.Maximum) * 255, Integer)
 
-      g.FillRectangle(New SolidBrush(Color.FromArgb(a, src.BackColor)), rectDest)
+      Using br As New SolidBrush(Color.FromArgb(a, src.BackColor))
+        g.FillRectangle(br, rectDest)
+      End Using
     Catch
     End Try
   End Sub
@@ -999,8 +1002,9 @@ Public Class frmDlgSetting
     chkNotifyWnd_UseFade.Enabled = flg
     chkNotifyWnd_UseTransparency.Enabled = flg
     chkNotifyWnd_BorderStyle.Enabled = flg
-    btnNotifyWnd_ChangeTransparencyColor.Enabled = flg
+    btnNotifyWnd_ChangeTransparencyColor.Enabled = flg And chkNotifyWnd_UseTransparency.Checked
 
+    If Not picNotifyWnd_BackgroundImage.Image Is Nothing Then picNotifyWnd_BackgroundImage.Image.Dispose() : picNotifyWnd_BackgroundImage.Image = Nothing
     If flg = True Then
       Try
         picNotifyWnd_BackgroundImage.Image = New Bitmap(CStr(btnNotifyWnd_ChangeImage.Tag))

@@ -135,6 +135,7 @@ Partial Public Class frmMailProperty
 
 		frmMailHeaderToShow.SetFilePath(m_FilePath)
 		frmMailHeaderToShow.ShowDialog()
+		frmMailHeaderToShow.Dispose()
     End Sub
 
     Private Sub RichTextBox1_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RichTextBox1.SelectionChanged

@@ -724,6 +724,8 @@ Partial Public Class frmMain
             Using fs As New System.IO.FileStream(strTemp, System.IO.FileMode.Create)
                 b.Save(fs, System.Drawing.Imaging.ImageFormat.Jpeg)
             End Using
+            g.Dispose()
+            b.Dispose()
         Catch
             ' Any failure, such as a missing or unreadable image or a Temp folder that cannot be
             ' written, passes an empty path instead.

@@ -81,6 +81,7 @@ Partial Public Class frmMain
             End If
         Next
         g.ReleaseHdc(m_hdc)
+        g.Dispose()
 
         If bCheckLimit Then
             strInfo = strInfo & "    省略 ..."
@@ -329,6 +330,9 @@ Partial Public Class frmMain
             Else
                 NotifyIcon1.Modify()
             End If
+        Else
+            ' The tray keeps the icon it has, so the one just made is not needed.
+            icoIcon.Dispose()
         End If
 
     End Sub

@@ -43,23 +43,25 @@ Module modSnapScreenForSubclass
         ' モニタの作業領域の座標と大きさを得ます。
         Dim scnRect As Rectangle = Screen.PrimaryScreen.WorkingArea
 
-        ' Only the primary screen's working area is used.
+        ' Only the primary screen's working area is used. Like the window RECT, its Width and
+        ' Height hold the right and bottom edges.
         Dim scnRect2 As CAppSettings.RECT
         scnRect2.Left = scnRect.Left
         scnRect2.Top = scnRect.Top
-        scnRect2.Width = scnRect.Width
-        scnRect2.Height = scnRect.Height
+        scnRect2.Width = scnRect.Right
+        scnRect2.Height = scnRect.Bottom
 
         ' フォームの座標と大きさを変更します。
         ' (1)左端が近づいていた場合は左端にくっつけます。
         If frmRect.Left <= scnRect2.Left + SNAPSCREEN_WIDTH And frmRect.Left >= scnRect2.Left - SNAPSCREEN_WIDTH Then
-            ' While Left stays within 15 of the edge, each move adds Left to offset.X and the form
-            ' is held at the edge. Once the total reaches 15, the form is released to x = 15.
-            offset.X += frmRect.Left
+            ' While Left stays within 15 of the edge, each move adds its distance from the edge to
+            ' offset.X and the form is held at the edge. Once the total reaches 15, the form is
+            ' released 15 from the edge.
+            offset.X += frmRect.Left - scnRect2.Left
             frmRect.Left = scnRect2.Left
             If offset.X >= SNAPSCREEN_WIDTH Then
                 offset.X = 0
-                frmRect.Left = SNAPSCREEN_WIDTH
+                frmRect.Left = scnRect2.Left + SNAPSCREEN_WIDTH
             End If
         ElseIf frmRect.Width >= scnRect2.Width - SNAPSCREEN_WIDTH And frmRect.Width <= scnRect2.Width + SNAPSCREEN_WIDTH Then
             ' (2)右端が近づいていた場合は右端にくっつけます。
@@ -75,11 +77,11 @@ Module modSnapScreenForSubclass
         End If
         ' (3)上端が近づいていた場合は上端にくっつけます。
         If frmRect.Top <= scnRect2.Top + SNAPSCREEN_WIDTH And frmRect.Top >= scnRect2.Top - SNAPSCREEN_WIDTH Then
-            offset.Y += (frmRect.Top)
+            offset.Y += (frmRect.Top - scnRect2.Top)
             frmRect.Top = scnRect2.Top
             If offset.Y >= SNAPSCREEN_WIDTH Then
                 offset.Y = 0
-                frmRect.Top = SNAPSCREEN_WIDTH
+                frmRect.Top = scnRect2.Top + SNAPSCREEN_WIDTH
             End If
         ElseIf frmRect.Height >= scnRect2.Height - SNAPSCREEN_WIDTH And frmRect.Height <= scnRect2.Height + SNAPSCREEN_WIDTH Then
             ' (4)下端が近づいていた場合は下端にくっつけます。

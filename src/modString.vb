@@ -111,9 +111,9 @@ Module modString
 
             'get the required buffer size
             bufstr = New StringBuilder(254)
-            ret = GetTimeFormat(LOCALE_USER_DEFAULT, DATE_LONGDATE, ts, strDate, bufstr, dwFlags)
+            ret = GetTimeFormat(LOCALE_USER_DEFAULT, dwFlags, ts, strDate, bufstr, dwFlags)
             bufstr = New StringBuilder(ret)
-            ret = GetTimeFormat(LOCALE_USER_DEFAULT, DATE_LONGDATE, ts, strDate, bufstr, ret)
+            ret = GetTimeFormat(LOCALE_USER_DEFAULT, dwFlags, ts, strDate, bufstr, ret)
             sTime = Mid$(bufstr.ToString(), 1, ret - 1)
 
             ' sDate is Nothing when bDate is False. VB compares Nothing equal to "", so no space
