@@ -165,8 +165,6 @@ Partial Public Class frmMain
         '閲覧ウィンドウを作成し、メールを開く
         '   ただし添付ファイル保存時はメッセージボックスを表示させたいため（その方法が不明なため）
         '   UIを停止できず、スレッドを生成できない。
-        m_thNewPreviewWindow_FilePath = strFilePath
-        m_thNewPreviewWindow_ContentLength = nContentLength
 
         ' When a save-as path is pending, the mail file is copied instead of previewed. The path
         ' is cleared whether the copy succeeds or not, and a failed copy is logged.

@@ -53,8 +53,6 @@ Partial Public Class frmMain
     Private m_MailCheck_OffsetTime As Integer               'メールチェックを指定した時刻に開始するように（秒数単位）する　例えば、8:05ピッタリの場合は、現在時刻    （:00の場合）
     Private m_MailCheck_AtID As String                     '何番目のメールチェック予約設定か？任意の設定値が格納されるようになっている。「何個目」という風にしていない
     Private m_bMailChecking As Boolean                      'メールチェック中はTRUE
-    Private m_thNewPreviewWindow_FilePath As String         '新規プレビューウィンドウのためのファイルパス
-    Private m_thNewPreviewWindow_ContentLength As Integer   '新規プレビューウィンドウのためのファイルサイズ
     Private m_BeforeWindowState As FormWindowState 'メール送信パネル表示の時はテキストボックスがアクティブになった際に展開しないといけない
     Private m_ColumnSorter As CListViewColumnSorter
     Private m_Menus_ColumnSortKeys As MenuItem() 'ソートしたい列を指定するコンテキストメニューの項目
