@@ -1,4 +1,4 @@
-Module Module1
+Module modVisualStyle
     Private Declare Function IsThemeActive Lib "uxtheme" () As Boolean
 
     ''' <summary>
