@@ -55,7 +55,7 @@ Public Class frmDlgEditToolbarButton
         Next
 
         btnRemove.Enabled = (lvwDest.Items.Count <> 0)
-        ' Add, Up and Down stay off until a mouse click lets check() see a selected item.
+        ' Add, Up and Down stay off until a mouse click lets UpdateButtonStates() see a selected item.
         btnAdd.Enabled = False
         btnUp.Enabled = False
         btnDown.Enabled = False
@@ -188,7 +188,7 @@ Public Class frmDlgEditToolbarButton
     ''' into an empty list. Only mouse-up calls this, so keyboard moves leave the button states
     ''' unchanged.
     ''' </summary>
-    Public Sub check()
+    Public Sub UpdateButtonStates()
         Dim destEnabled As Boolean, srcEnabled As Boolean
         destEnabled = (Not lvwDest.FocusedItem Is Nothing) AndAlso lvwDest.FocusedItem.Selected
         srcEnabled = (Not lvwSrc.FocusedItem Is Nothing) AndAlso lvwSrc.FocusedItem.Selected
@@ -204,11 +204,11 @@ Public Class frmDlgEditToolbarButton
     End Sub
 
     Private Sub lvwDest_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvwDest.MouseUp
-        check()
+        UpdateButtonStates()
     End Sub
 
     Private Sub lvwSrc_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvwSrc.MouseUp
-        check()
+        UpdateButtonStates()
     End Sub
 
 End Class

@@ -348,10 +348,10 @@ Public Class frmNotify
 
     ' Если там собираться делать ещё таймер то его Интервал лучше не менять при его ПОЯВЛЕНИИ
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        Me.foo()
+        Me.SlideStep()
     End Sub
 
-    Public Sub foo()
+    Public Sub SlideStep()
         ' The timer is stopped first, so the next tick is counted from the end of this one. Every
         ' path below either restarts it or leaves it stopped.
         Me.Timer1.Stop()

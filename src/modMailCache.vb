@@ -103,7 +103,7 @@ Module modMailCache
         Dim strData As String
 
         ' HEADER
-        AT(strData, "Version", 2)
+        AddKeyValueLine(strData, "Version", 2)
 
         Dim strTemp() As String
 
@@ -111,15 +111,15 @@ Module modMailCache
             ' Items without a header are not written, so they disappear on the next read.
             If c.Items(nI).Header Is Nothing Then Continue For
 
-            AT(strData, "MailIndex", c.Items(nI).MailIndex)
+            AddKeyValueLine(strData, "MailIndex", c.Items(nI).MailIndex)
             With c
                 ' Date parts are not zero padded; ReadMCC accepts this because it splits on "-".
                 strTemp = New String() {.Items(nI).ModifiedDate.Year, "-", .Items(nI).ModifiedDate.Month, "-", .Items(nI).ModifiedDate.Day, "-", .Items(nI).ModifiedDate.Hour, "-", .Items(nI).ModifiedDate.Minute, "-", .Items(nI).ModifiedDate.Second}
             End With
             strValue = String.Concat(strTemp)
-            AT(strData, "ModifiedDate", strValue)
+            AddKeyValueLine(strData, "ModifiedDate", strValue)
 
-            AT(strData, "Header", EncryptString(c.Items(nI).Header, "X"))
+            AddKeyValueLine(strData, "Header", EncryptString(c.Items(nI).Header, "X"))
         Next
 
         WriteFile(strFile, strData)

@@ -249,31 +249,31 @@ Module modSaveSettings
         strLine = ""
         Try
             With c
-                AT(strLine, "Version", 2)
-                AT(strLine, "Name", .Name)
-                AT(strLine, "POP_Host", .Host)
-                AT(strLine, "POP_Port", .Port)
-                AT(strLine, "POP_UserName", .UserName)
-                AT(strLine, "POP_Password", .Password)
-                AT(strLine, "POP_Algorithm", .Algorithm)
-                AT(strLine, "POP_MailCheckMode", .MailCheckMode)
-                AT(strLine, "POP_Enabled", .Enabled)
+                AddKeyValueLine(strLine, "Version", 2)
+                AddKeyValueLine(strLine, "Name", .Name)
+                AddKeyValueLine(strLine, "POP_Host", .Host)
+                AddKeyValueLine(strLine, "POP_Port", .Port)
+                AddKeyValueLine(strLine, "POP_UserName", .UserName)
+                AddKeyValueLine(strLine, "POP_Password", .Password)
+                AddKeyValueLine(strLine, "POP_Algorithm", .Algorithm)
+                AddKeyValueLine(strLine, "POP_MailCheckMode", .MailCheckMode)
+                AddKeyValueLine(strLine, "POP_Enabled", .Enabled)
 
-                AT(strLine, "MailAddress", .SMTP.MailAddress)
-                AT(strLine, "SMTP_Host", .SMTP.Host)
-                AT(strLine, "SMTP_UserName", .SMTP.UserName)
-                AT(strLine, "SMTP_Port", .SMTP.Port)
-                AT(strLine, "SMTP_AutoResponce_Enabled", .SMTP.bEnabled)
+                AddKeyValueLine(strLine, "MailAddress", .SMTP.MailAddress)
+                AddKeyValueLine(strLine, "SMTP_Host", .SMTP.Host)
+                AddKeyValueLine(strLine, "SMTP_UserName", .SMTP.UserName)
+                AddKeyValueLine(strLine, "SMTP_Port", .SMTP.Port)
+                AddKeyValueLine(strLine, "SMTP_AutoResponce_Enabled", .SMTP.bEnabled)
 
                 '複数行なので、キャッシュのヘッダーと同じく一行にして書く
-                AT(strLine, "SMTP_AutoResponce_Header", EncryptString(.SMTP.Responce.Mail.Header, "X"))
-                AT(strLine, "SMTP_AutoResponce_Body", EncryptString(.SMTP.Responce.Mail.Body, "X"))
+                AddKeyValueLine(strLine, "SMTP_AutoResponce_Header", EncryptString(.SMTP.Responce.Mail.Header, "X"))
+                AddKeyValueLine(strLine, "SMTP_AutoResponce_Body", EncryptString(.SMTP.Responce.Mail.Body, "X"))
                 If Not .SMTP.Responce.ConditionalItems Is Nothing Then
                     Dim j As Integer
                     Dim tmp_with As CMailAccountManager.CMailAccount.AutoResponceAccount.Conditional
                     For j = 0 To .SMTP.Responce.ConditionalItems.Length - 1
                         tmp_with = .SMTP.Responce.ConditionalItems(j)
-                        AT(strLine, "SMTP_AutoResponce_ConditionalItems", tmp_with.Name & ":" & tmp_with.Value)
+                        AddKeyValueLine(strLine, "SMTP_AutoResponce_ConditionalItems", tmp_with.Name & ":" & tmp_with.Value)
                     Next
                 End If
             End With
@@ -300,30 +300,30 @@ Module modSaveSettings
     ''' </summary>
     Public Sub LoadSetting()
         If System.IO.File.Exists("AppSettings.xml") Then
-            LoadSettings1()
+            LoadSettings_Version1()
         Else
             DefaultSetting()
             LoadSettings_Version2()
         End If
 
     End Sub
-    Public Sub SaveSettings1()
+    Public Sub SaveSettings_Version1()
         XMLWriteFile("AppSettings.xml", g_AppSettings, GetType(CAppSettings))
     End Sub
 
     ''' <summary>
     ''' DefaultSetting runs on the current g_AppSettings, which must already exist, and is then
-    ''' replaced by the deserialized object. def() fills only the list icon paths the XML left
-    ''' empty.
+    ''' replaced by the deserialized object. DefaultMailListIcons() fills only the list icon paths
+    ''' the XML left empty.
     ''' </summary>
-    Public Sub LoadSettings1()
+    Public Sub LoadSettings_Version1()
         Dim obj As Object
         Try
             DefaultSetting()
 
             XMLReadFile("AppSettings.xml", obj, GetType(CAppSettings))
             g_AppSettings = CType(obj, CAppSettings)
-            def()
+            DefaultMailListIcons()
         Catch
         End Try
 
@@ -430,9 +430,9 @@ Module modSaveSettings
             .Icon_NewMail = strDir & "ic_new.ico"
 
 
-            ' def() only fills list icon paths that are still empty, so calling it here sets them
-            ' for a fresh settings object.
-            def()
+            ' DefaultMailListIcons() only fills list icon paths that are still empty, so calling it
+            ' here sets them for a fresh settings object.
+            DefaultMailListIcons()
 
             .NotifyBalloon_Use = True
         End With
@@ -441,7 +441,7 @@ Module modSaveSettings
     ''' Fills the three mail list icon paths only when they are missing or empty, so a path the user
     ''' chose is never overwritten.
     ''' </summary>
-    Public Sub def()
+    Public Sub DefaultMailListIcons()
         Dim strDir As String
         strDir = Application.StartupPath & "\Resource\"
         With g_AppSettings
@@ -540,7 +540,7 @@ Module modSaveSettings
         Dim strLine As String
         strLine = ""
         With g_IgnoreMailConditionalManager
-            AT(strLine, "Version", g_IgnoreMailConditionalManager.Version)
+            AddKeyValueLine(strLine, "Version", g_IgnoreMailConditionalManager.Version)
             If Not .Items Is Nothing Then
                 For i = 0 To .Items.Length - 1
                     If Not .Items(i) Is Nothing Then
@@ -550,7 +550,7 @@ Module modSaveSettings
                             Dim tmp_with2 As CIgnoreMailConditionalManager.ItemGroup.Item
                             For j = 0 To tmp_with.Items.Length - 1
                                 tmp_with2 = tmp_with.Items(j)
-                                AT(strLine, "Item", tmp_with2.Name & ":" & tmp_with2.Value)
+                                AddKeyValueLine(strLine, "Item", tmp_with2.Name & ":" & tmp_with2.Value)
                             Next
                         End If
                     End If
@@ -874,133 +874,133 @@ Module modSaveSettings
 
         Dim j As Integer
         With g_AppSettings
-            AT(strLine, "Version", .Version)
-            AT(strLine, "MainWindow_SaveBounds", .MainWindow_SaveBounds)
-            AT(strLine, "MainWindow_Bounds_Left", .MainWindow_Bounds.Left)
-            AT(strLine, "MainWindow_Bounds_Top", .MainWindow_Bounds.Top)
-            AT(strLine, "MainWindow_Bounds_Width", .MainWindow_Bounds.Width)
-            AT(strLine, "MainWindow_Bounds_Height", .MainWindow_Bounds.Height)
-            AT(strLine, "MainWindow_Style", .MainWindow_Style)
+            AddKeyValueLine(strLine, "Version", .Version)
+            AddKeyValueLine(strLine, "MainWindow_SaveBounds", .MainWindow_SaveBounds)
+            AddKeyValueLine(strLine, "MainWindow_Bounds_Left", .MainWindow_Bounds.Left)
+            AddKeyValueLine(strLine, "MainWindow_Bounds_Top", .MainWindow_Bounds.Top)
+            AddKeyValueLine(strLine, "MainWindow_Bounds_Width", .MainWindow_Bounds.Width)
+            AddKeyValueLine(strLine, "MainWindow_Bounds_Height", .MainWindow_Bounds.Height)
+            AddKeyValueLine(strLine, "MainWindow_Style", .MainWindow_Style)
 
-            AT(strLine, "MainWindow_MailList_Font_FaceName", .MainWindow_MailList_Font.FaceName)
-            AT(strLine, "MainWindow_MailList_Font_Size", .MainWindow_MailList_Font.Size)
-            AT(strLine, "MainWindow_MailList_Font_Style", .MainWindow_MailList_Font.Style)
-            AT(strLine, "MainWindow_MailList_Text_Color", .MainWindow_MailList_Text_Color)
-            AT(strLine, "MainWindow_MailList_Back_Color", .MainWindow_MailList_Back_Color)
-            AT(strLine, "MainWindow_MailList_UseBackgroundImage", .MainWindow_MailList_UseBackgroundImage)
-            AT(strLine, "MainWindow_MailList_BackgroundImage", .MainWindow_MailList_BackgroundImage)
-            AT(strLine, "MainWindow_MailList_Back_Alpha", .MainWindow_MailList_Back_Alpha)
+            AddKeyValueLine(strLine, "MainWindow_MailList_Font_FaceName", .MainWindow_MailList_Font.FaceName)
+            AddKeyValueLine(strLine, "MainWindow_MailList_Font_Size", .MainWindow_MailList_Font.Size)
+            AddKeyValueLine(strLine, "MainWindow_MailList_Font_Style", .MainWindow_MailList_Font.Style)
+            AddKeyValueLine(strLine, "MainWindow_MailList_Text_Color", .MainWindow_MailList_Text_Color)
+            AddKeyValueLine(strLine, "MainWindow_MailList_Back_Color", .MainWindow_MailList_Back_Color)
+            AddKeyValueLine(strLine, "MainWindow_MailList_UseBackgroundImage", .MainWindow_MailList_UseBackgroundImage)
+            AddKeyValueLine(strLine, "MainWindow_MailList_BackgroundImage", .MainWindow_MailList_BackgroundImage)
+            AddKeyValueLine(strLine, "MainWindow_MailList_Back_Alpha", .MainWindow_MailList_Back_Alpha)
 
-            AT(strLine, "MainWindow_Log_Font_FaceName", .MainWindow_Log_Font.FaceName)
-            AT(strLine, "MainWindow_Log_Font_Size", .MainWindow_Log_Font.Size)
-            AT(strLine, "MainWindow_Log_Font_Style", .MainWindow_Log_Font.Style)
-            AT(strLine, "MainWindow_Log_Text_Color", .MainWindow_Log_Text_Color)
-            AT(strLine, "MainWindow_Log_Back_Color", .MainWindow_Log_Back_Color)
+            AddKeyValueLine(strLine, "MainWindow_Log_Font_FaceName", .MainWindow_Log_Font.FaceName)
+            AddKeyValueLine(strLine, "MainWindow_Log_Font_Size", .MainWindow_Log_Font.Size)
+            AddKeyValueLine(strLine, "MainWindow_Log_Font_Style", .MainWindow_Log_Font.Style)
+            AddKeyValueLine(strLine, "MainWindow_Log_Text_Color", .MainWindow_Log_Text_Color)
+            AddKeyValueLine(strLine, "MainWindow_Log_Back_Color", .MainWindow_Log_Back_Color)
 
-            AT(strLine, "MainWindow_Tab_Font_FaceName", .MainWindow_Tab_Font.FaceName)
-            AT(strLine, "MainWindow_Tab_Font_Size", .MainWindow_Tab_Font.Size)
-            AT(strLine, "MainWindow_Tab_Font_Style", .MainWindow_Tab_Font.Style)
-            AT(strLine, "MainWindow_Tab_Text_Color", .MainWindow_Tab_Text_Color)
-            AT(strLine, "MainWindow_Tab_Back_Color", .MainWindow_Tab_Back_Color)
+            AddKeyValueLine(strLine, "MainWindow_Tab_Font_FaceName", .MainWindow_Tab_Font.FaceName)
+            AddKeyValueLine(strLine, "MainWindow_Tab_Font_Size", .MainWindow_Tab_Font.Size)
+            AddKeyValueLine(strLine, "MainWindow_Tab_Font_Style", .MainWindow_Tab_Font.Style)
+            AddKeyValueLine(strLine, "MainWindow_Tab_Text_Color", .MainWindow_Tab_Text_Color)
+            AddKeyValueLine(strLine, "MainWindow_Tab_Back_Color", .MainWindow_Tab_Back_Color)
 
-            AT(strLine, "MainWindow_TopMost", .MainWindow_TopMost)
-            AT(strLine, "MainWindow_SnapOnScreenEdge", .MainWindow_SnapOnScreenEdge)
+            AddKeyValueLine(strLine, "MainWindow_TopMost", .MainWindow_TopMost)
+            AddKeyValueLine(strLine, "MainWindow_SnapOnScreenEdge", .MainWindow_SnapOnScreenEdge)
 
-            AT(strLine, "MainWindow_Toolbar_Visible", .MainWindow_Toolbar_Visible)
-            AT(strLine, "MainWindow_Toolbar_Text_Visible", .MainWindow_Toolbar_Text_Visible)
+            AddKeyValueLine(strLine, "MainWindow_Toolbar_Visible", .MainWindow_Toolbar_Visible)
+            AddKeyValueLine(strLine, "MainWindow_Toolbar_Text_Visible", .MainWindow_Toolbar_Text_Visible)
             If Not .MainWindow_Toolbar_Buttons Is Nothing Then
                 For j = 0 To .MainWindow_Toolbar_Buttons.Length - 1
-                    AT(strLine, "MainWindow_Toolbar_Buttons_Items", .MainWindow_Toolbar_Buttons(j))
+                    AddKeyValueLine(strLine, "MainWindow_Toolbar_Buttons_Items", .MainWindow_Toolbar_Buttons(j))
                 Next
             End If
 
-            AT(strLine, "MainWindow_Statusbar_Text_Color", .MainWindow_Statusbar_Text_Color)
-            AT(strLine, "MainWindow_Statusbar_Back_Color", .MainWindow_Statusbar_Back_Color)
-            AT(strLine, "MainWindow_Statusbar_Visible", .MainWindow_Statusbar_Visible)
+            AddKeyValueLine(strLine, "MainWindow_Statusbar_Text_Color", .MainWindow_Statusbar_Text_Color)
+            AddKeyValueLine(strLine, "MainWindow_Statusbar_Back_Color", .MainWindow_Statusbar_Back_Color)
+            AddKeyValueLine(strLine, "MainWindow_Statusbar_Visible", .MainWindow_Statusbar_Visible)
 
-            AT(strLine, "MainWindow_Statusbar_Font_FaceName", .MainWindow_Statusbar_Font.FaceName)
-            AT(strLine, "MainWindow_Statusbar_Font_Size", .MainWindow_Statusbar_Font.Size)
-            AT(strLine, "MainWindow_Statusbar_Font_Style", .MainWindow_Statusbar_Font.Style)
+            AddKeyValueLine(strLine, "MainWindow_Statusbar_Font_FaceName", .MainWindow_Statusbar_Font.FaceName)
+            AddKeyValueLine(strLine, "MainWindow_Statusbar_Font_Size", .MainWindow_Statusbar_Font.Size)
+            AddKeyValueLine(strLine, "MainWindow_Statusbar_Font_Style", .MainWindow_Statusbar_Font.Style)
 
             If Not .MainWindow_Column_Visibles Is Nothing Then
                 For j = 0 To .MainWindow_Column_Visibles.Length - 1
-                    AT(strLine, "MainWindow_Column_Visibles_Items_Name", .MainWindow_Column_Visibles(j).Name)
-                    AT(strLine, "MainWindow_Column_Visibles_Items_Width", .MainWindow_Column_Visibles(j).Width)
-                    AT(strLine, "MainWindow_Column_Visibles_Items_Align", .MainWindow_Column_Visibles(j).Align)
+                    AddKeyValueLine(strLine, "MainWindow_Column_Visibles_Items_Name", .MainWindow_Column_Visibles(j).Name)
+                    AddKeyValueLine(strLine, "MainWindow_Column_Visibles_Items_Width", .MainWindow_Column_Visibles(j).Width)
+                    AddKeyValueLine(strLine, "MainWindow_Column_Visibles_Items_Align", .MainWindow_Column_Visibles(j).Align)
                 Next
             End If
 
-            AT(strLine, "MainWindow_Column_Sort_Key", .MainWindow_Column_Sort_Key)
-            AT(strLine, "MainWindow_Column_Sort_Order", .MainWindow_Column_Sort_Order)
+            AddKeyValueLine(strLine, "MainWindow_Column_Sort_Key", .MainWindow_Column_Sort_Key)
+            AddKeyValueLine(strLine, "MainWindow_Column_Sort_Order", .MainWindow_Column_Sort_Order)
 
-            AT(strLine, "MainWindow_AutoShow", .MainWindow_AutoShow)
-            AT(strLine, "MailCheck_Auto", .MailCheck_Auto)
-            AT(strLine, "MailCheck_Interval", .MailCheck_Interval)
+            AddKeyValueLine(strLine, "MainWindow_AutoShow", .MainWindow_AutoShow)
+            AddKeyValueLine(strLine, "MailCheck_Auto", .MailCheck_Auto)
+            AddKeyValueLine(strLine, "MailCheck_Interval", .MailCheck_Interval)
 
-            AT(strLine, "Startup_Minimized", .Startup_Minimized)
-            AT(strLine, "Startup_MailCheck", .Startup_MailCheck)
+            AddKeyValueLine(strLine, "Startup_Minimized", .Startup_Minimized)
+            AddKeyValueLine(strLine, "Startup_MailCheck", .Startup_MailCheck)
 
-            AT(strLine, "NotifyWindow_AutoShow", .NotifyWindow_AutoShow)
-            AT(strLine, "NotifyWindow_SnapScreen", .NotifyWindow_SnapScreen)
-            AT(strLine, "NotifyWindow_UseAutoHideen", .NotifyWindow_UseAutoHideen)
-            AT(strLine, "NotifyWindow_WaitTime", .NotifyWindow_WaitTime)
-            AT(strLine, "NotifyWindow_BackgroundImage", .NotifyWindow_BackgroundImage)
-            AT(strLine, "NotifyWindow_ShowEffect", .NotifyWindow_ShowEffect)
-            AT(strLine, "NotifyWindow_UseTransparencyColor", .NotifyWindow_UseTransparencyColor)
-            AT(strLine, "NotifyWindow_TransparencyColor", .NotifyWindow_TransparencyColor)
-            AT(strLine, "NotifyWindow_BorderStyle", .NotifyWindow_BorderStyle)
+            AddKeyValueLine(strLine, "NotifyWindow_AutoShow", .NotifyWindow_AutoShow)
+            AddKeyValueLine(strLine, "NotifyWindow_SnapScreen", .NotifyWindow_SnapScreen)
+            AddKeyValueLine(strLine, "NotifyWindow_UseAutoHideen", .NotifyWindow_UseAutoHideen)
+            AddKeyValueLine(strLine, "NotifyWindow_WaitTime", .NotifyWindow_WaitTime)
+            AddKeyValueLine(strLine, "NotifyWindow_BackgroundImage", .NotifyWindow_BackgroundImage)
+            AddKeyValueLine(strLine, "NotifyWindow_ShowEffect", .NotifyWindow_ShowEffect)
+            AddKeyValueLine(strLine, "NotifyWindow_UseTransparencyColor", .NotifyWindow_UseTransparencyColor)
+            AddKeyValueLine(strLine, "NotifyWindow_TransparencyColor", .NotifyWindow_TransparencyColor)
+            AddKeyValueLine(strLine, "NotifyWindow_BorderStyle", .NotifyWindow_BorderStyle)
 
-            AT(strLine, "Sound_Play", .Sound_Play)
-            AT(strLine, "Sound_UseNewMail", .Sound_UseNewMail)
-            AT(strLine, "Sound_NewMail", .Sound_NewMail)
-            AT(strLine, "Icon_Waiting", .Icon_Waiting)
-            AT(strLine, "Icon_Communication", .Icon_Communication)
-            AT(strLine, "Icon_NewMail", .Icon_NewMail)
-            AT(strLine, "Icon_MailList_NewMail", .Icon_MailList_NewMail)
-            AT(strLine, "Icon_MailList_Attachment", .Icon_MailList_Attachment)
-            AT(strLine, "Icon_MailList_Priority", .Icon_MailList_Priority)
+            AddKeyValueLine(strLine, "Sound_Play", .Sound_Play)
+            AddKeyValueLine(strLine, "Sound_UseNewMail", .Sound_UseNewMail)
+            AddKeyValueLine(strLine, "Sound_NewMail", .Sound_NewMail)
+            AddKeyValueLine(strLine, "Icon_Waiting", .Icon_Waiting)
+            AddKeyValueLine(strLine, "Icon_Communication", .Icon_Communication)
+            AddKeyValueLine(strLine, "Icon_NewMail", .Icon_NewMail)
+            AddKeyValueLine(strLine, "Icon_MailList_NewMail", .Icon_MailList_NewMail)
+            AddKeyValueLine(strLine, "Icon_MailList_Attachment", .Icon_MailList_Attachment)
+            AddKeyValueLine(strLine, "Icon_MailList_Priority", .Icon_MailList_Priority)
 
-            AT(strLine, "PreviewWindow_SaveBounds", .PreviewWindow_SaveBounds)
-            AT(strLine, "PreviewWindow_Bounds_Left", .PreviewWindow_Bounds.Left)
-            AT(strLine, "PreviewWindow_Bounds_Top", .PreviewWindow_Bounds.Top)
-            AT(strLine, "PreviewWindow_Bounds_Width", .PreviewWindow_Bounds.Width)
-            AT(strLine, "PreviewWindow_Bounds_Height", .PreviewWindow_Bounds.Height)
-            AT(strLine, "PreviewWindow_Style", .PreviewWindow_Style)
-            AT(strLine, "PreviewWindow_Font_FaceName", .PreviewWindow_Font.FaceName)
-            AT(strLine, "PreviewWindow_Font_Size", .PreviewWindow_Font.Size)
-            AT(strLine, "PreviewWindow_Font_Style", .PreviewWindow_Font.Style)
-            AT(strLine, "PreviewWindow_UnFixed_FontName", .PreviewWindow_UnFixed_FontName)
-            AT(strLine, "PreviewWindow_UseFixedFont", .PreviewWindow_UseFixedFont)
-            AT(strLine, "PreviewWindow_Text_Color", .PreviewWindow_Text_Color)
-            AT(strLine, "PreviewWindow_Back_Color", .PreviewWindow_Back_Color)
-            AT(strLine, "PreviewWindow_Font_HeightLight", .PreviewWindow_Font_HeightLight)
-            AT(strLine, "PreviewWindow_Attachments_AutoShowImage", .PreviewWindow_Attachments_AutoShowImage)
-            AT(strLine, "PreviewWindow_OverlapText", .PreviewWindow_OverlapText)
-            AT(strLine, "PreviewWindow_VirusFileShowMessage", .PreviewWindow_VirusFileShowMessage)
+            AddKeyValueLine(strLine, "PreviewWindow_SaveBounds", .PreviewWindow_SaveBounds)
+            AddKeyValueLine(strLine, "PreviewWindow_Bounds_Left", .PreviewWindow_Bounds.Left)
+            AddKeyValueLine(strLine, "PreviewWindow_Bounds_Top", .PreviewWindow_Bounds.Top)
+            AddKeyValueLine(strLine, "PreviewWindow_Bounds_Width", .PreviewWindow_Bounds.Width)
+            AddKeyValueLine(strLine, "PreviewWindow_Bounds_Height", .PreviewWindow_Bounds.Height)
+            AddKeyValueLine(strLine, "PreviewWindow_Style", .PreviewWindow_Style)
+            AddKeyValueLine(strLine, "PreviewWindow_Font_FaceName", .PreviewWindow_Font.FaceName)
+            AddKeyValueLine(strLine, "PreviewWindow_Font_Size", .PreviewWindow_Font.Size)
+            AddKeyValueLine(strLine, "PreviewWindow_Font_Style", .PreviewWindow_Font.Style)
+            AddKeyValueLine(strLine, "PreviewWindow_UnFixed_FontName", .PreviewWindow_UnFixed_FontName)
+            AddKeyValueLine(strLine, "PreviewWindow_UseFixedFont", .PreviewWindow_UseFixedFont)
+            AddKeyValueLine(strLine, "PreviewWindow_Text_Color", .PreviewWindow_Text_Color)
+            AddKeyValueLine(strLine, "PreviewWindow_Back_Color", .PreviewWindow_Back_Color)
+            AddKeyValueLine(strLine, "PreviewWindow_Font_HeightLight", .PreviewWindow_Font_HeightLight)
+            AddKeyValueLine(strLine, "PreviewWindow_Attachments_AutoShowImage", .PreviewWindow_Attachments_AutoShowImage)
+            AddKeyValueLine(strLine, "PreviewWindow_OverlapText", .PreviewWindow_OverlapText)
+            AddKeyValueLine(strLine, "PreviewWindow_VirusFileShowMessage", .PreviewWindow_VirusFileShowMessage)
 
-            AT(strLine, "Logger_Output", .Logger_POP_OutputFile)
+            AddKeyValueLine(strLine, "Logger_Output", .Logger_POP_OutputFile)
 
-            AT(strLine, "NotifyLED_Use", .NotifyLED_Use)
-            AT(strLine, "NotifyLED_Pattern", .NotifyLED_Pattern)
+            AddKeyValueLine(strLine, "NotifyLED_Use", .NotifyLED_Use)
+            AddKeyValueLine(strLine, "NotifyLED_Pattern", .NotifyLED_Pattern)
 
-            AT(strLine, "NotifyBalloon_Use", .NotifyBalloon_Use)
-            AT(strLine, "NotifyBalloon_FirstMessage", .NotifyBalloon_FirstMessage)
-            AT(strLine, "Ignore_AutoDeleteMail", .Ignore_AutoDeleteMail)
-            AT(strLine, "Ignore_AutoDeleteMail_DelayDays", .Ignore_AutoDeleteMail_DelayDays)
+            AddKeyValueLine(strLine, "NotifyBalloon_Use", .NotifyBalloon_Use)
+            AddKeyValueLine(strLine, "NotifyBalloon_FirstMessage", .NotifyBalloon_FirstMessage)
+            AddKeyValueLine(strLine, "Ignore_AutoDeleteMail", .Ignore_AutoDeleteMail)
+            AddKeyValueLine(strLine, "Ignore_AutoDeleteMail_DelayDays", .Ignore_AutoDeleteMail_DelayDays)
 
-            AT(strLine, "Mailer_CustomPath", .Mailer_CustomPath)
-            AT(strLine, "Mailer_ShellAndClose", .Mailer_ShellAndClose)
+            AddKeyValueLine(strLine, "Mailer_CustomPath", .Mailer_CustomPath)
+            AddKeyValueLine(strLine, "Mailer_ShellAndClose", .Mailer_ShellAndClose)
 
-            AT(strLine, "CreatedShortcutFileVersion", .CreatedShortcutFileVersion)
+            AddKeyValueLine(strLine, "CreatedShortcutFileVersion", .CreatedShortcutFileVersion)
 
-            AT(strLine, "DeleteMailToMailCheck", .DeleteMailToMailCheck)
+            AddKeyValueLine(strLine, "DeleteMailToMailCheck", .DeleteMailToMailCheck)
 
 
         End With
         WriteFile("app-settings.dat", strLine)
     End Sub
 
-    Public Sub AT(ByRef strDest As String, ByVal strSrc As String, ByVal oSrc2 As Object)
+    Public Sub AddKeyValueLine(ByRef strDest As String, ByVal strSrc As String, ByVal oSrc2 As Object)
         ' One "key=value" line per call, ended by CRLF. Every loader splits on vbNewLine, so a
         ' value containing a line break would be read back as separate lines. Numbers and booleans
         ' are turned into text with the current culture, and CSng and CBool read them back with

@@ -114,13 +114,13 @@ Module modSendMail
 
             ' 「HELO」コマンドを送信してください、マシンネームなので適当でもOK。
             If Recv(Site1, strReceive, 220) Then
-                Send(Site1, CAP("HELO", strUserName))
+                Send(Site1, CommandLine("HELO", strUserName))
 
                 If Recv(Site1, strReceive, 250) Then
-                    Send(Site1, CAP("MAIL FROM:", strFrom))
+                    Send(Site1, CommandLine("MAIL FROM:", strFrom))
 
                     If Recv(Site1, strReceive, 250) Then
-                        Send(Site1, CAP("RCPT TO:", strTo))
+                        Send(Site1, CommandLine("RCPT TO:", strTo))
 
                         If Recv(Site1, strReceive, 250) Then
                             Send(Site1, "DATA")
@@ -185,8 +185,8 @@ Module modSendMail
         End Try
     End Function
 
-    Private Function CAP(ByVal strCommand As String, ByVal strParam As String) As String
-        CAP = strCommand & " " & strParam
+    Private Function CommandLine(ByVal strCommand As String, ByVal strParam As String) As String
+        CommandLine = strCommand & " " & strParam
     End Function
 
     Private Function Send(ByVal tcp As TcpClient, ByVal strMessage As String) As Boolean
