@@ -143,8 +143,7 @@ Public Class CPOPSocket
             Dim hashString As String = System.BitConverter.ToString(MD5Result)
             hashString = Replace(hashString, "-", "")
             hashString = LCase(hashString)
-            Dim strLegacy1 As String = Account.UserName & " " & hashString
-            SendDataln("APOP", strLegacy1)
+            SendDataln("APOP", Account.UserName & " " & hashString)
             If Responce() = False Then
                 InfoErr("APOPコマンドは失敗しました")
                 Throw New Exception("")
@@ -179,9 +178,9 @@ Public Class CPOPSocket
             InfoErr(Account.Host & " はメールチェックに向きません")
             Throw New Exception("")
         End If
-        Dim errText As String
-        FixMail(strMailMessage, errText)
-        strMailMessage = errText
+        Dim strFixedMessage As String
+        FixMail(strMailMessage, strFixedMessage)
+        strMailMessage = strFixedMessage
     End Sub
     Public Function IgnoreNothing() As Boolean
         Return m_IgnoreAutoDeleteMailIndices Is Nothing
@@ -193,14 +192,14 @@ Public Class CPOPSocket
         Catch
         End Try
 
-        Dim IsNew2 As Boolean = False
-        WriteCache(Account.SystemID, strMailMessage, nMailIndex, dDateTime, IsNew2, nMailSize)
-        Dim strMailID2 As String = CreateMailID(strMailMessage)
-        If IsNew2 = True Then
+        Dim bIsNew As Boolean = False
+        WriteCache(Account.SystemID, strMailMessage, nMailIndex, dDateTime, bIsNew, nMailSize)
+        Dim strMailID As String = CreateMailID(strMailMessage)
+        If bIsNew = True Then
             m_NewMailCount += 1
         End If
         IgnoreAutoMailDelete_IfAdd(strMailMessage, nMailIndex)
-        RaiseEvent AddList(strMailMessage, nMailSize, Account, strMailID2, IsNew2)
+        RaiseEvent AddList(strMailMessage, nMailSize, Account, strMailID, bIsNew)
     End Sub
     Public Sub IgnoreAutoMailDelete_IfAdd(ByVal strMailMessage As String, ByVal nMailIndex As Integer)
         Dim strBody As String
