@@ -97,9 +97,9 @@ L1_NextLoop:
         Return byteArray
     End Function
     Public Shared Function toJIS(ByVal s As String) As Byte()
-        Return Encoding.GetEncoding(50220).GetBytes(s)
+        Return Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.ISO2022JP_JIS).GetBytes(s)
     End Function
     Public Shared Function fromJIS(ByVal byt() As Byte) As String
-        Return Encoding.GetEncoding(50220).GetString(byt)
+        Return Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.ISO2022JP_JIS).GetString(byt)
     End Function
 End Class

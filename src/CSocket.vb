@@ -9,7 +9,7 @@ Public Class CSocket
     Private Const TIMEOUT_MS As Integer = 60000
     Private m_Client As TcpClient
     Private m_Stream As NetworkStream
-    Private Shared ReadOnly m_Encoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
+    Private Shared ReadOnly m_Encoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.SHIFT_JIS)
 
     Public Function Connect(ByVal strHost As String, ByVal nPort As Integer) As Boolean
         Try

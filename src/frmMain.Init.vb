@@ -458,7 +458,7 @@ Partial Public Class frmMain
 
 		RichTextBox1.DetectUrls = False
 
-		Info(Strings("-", 50))
+		Info(RepeatString("-", 50))
 		Info("")
 		Info("-        Always2 version " + Application.ProductVersion & "  POP LOGGER        -" + vbNewLine)
 		Info("")

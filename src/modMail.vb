@@ -684,17 +684,17 @@ Module modMail
 
         Dim n As Integer
         Dim i As Integer
-        Dim tmp As Integer
-        ' tmp2 is the part state: 0 before the first delimiter, 1 while reading a part's header
-        ' into text_bodyTemp, 2 while reading its data.
-        Dim tmp2 As Integer
+        Dim nMailIndex As Integer
+        ' 0 before the first delimiter, 1 while reading a part's header into text_bodyTemp, 2 while
+        ' reading its data.
+        Dim nPartState As Integer
         Dim nUnmatch As Integer
 
         Dim diskFrom As New CFile
         Dim diskTo As New CFile
 
         Dim result As String
-        Dim str_Time As String
+        Dim str_AccountID As String
         Dim str_Boundery As String
         Dim str_ContentTransferEncoding As String
         Dim str_ContentType As String
@@ -715,11 +715,11 @@ Module modMail
         '>>>メールファイル名
         Dim msgPath() As String = Split(strMailFilePath, "\")
         Dim tm() As String = Split(msgPath(msgPath.Length - 1), "_", 2)
-        str_Time = tm(0)
-        ' The file name must be <text>_<number>.<ext>: "abc_12.eml" gives str_Time "abc" and tmp
-        ' 12. A name without "_" or with a non-numeric second part throws here, before any file is
-        ' opened.
-        tmp = CInt(Split(tm(1), ".", 2)(0))
+        str_AccountID = tm(0)
+        ' The file name must be <text>_<number>.<ext>: "abc_12.eml" gives str_AccountID "abc" and
+        ' nMailIndex 12. A name without "_" or with a non-numeric second part throws here, before
+        ' any file is opened.
+        nMailIndex = CInt(Split(tm(1), ".", 2)(0))
 
         ' Starts as one Nothing slot, which stays when no attachment is written.
         ReDim ret_AttachmentFileNames(0)
@@ -761,12 +761,12 @@ Module modMail
                     End If
 
                     '>>>終端文字列
-                    If (tmp2 = 2 And result = str_Boundery) OrElse _
+                    If (nPartState = 2 And result = str_Boundery) OrElse _
                         result = str_Boundery & "--" Then
 
                         ' In the data state a delimiter ends the part and closes its file. The
                         ' closing delimiter is honored in any state.
-                        If (tmp2 = 2) And blnIsAttachment Then
+                        If (nPartState = 2) And blnIsAttachment Then
                             diskTo.Close()
                             blnIsAttachment = False
                         End If
@@ -774,10 +774,10 @@ Module modMail
                         'ヘッダー部分へ
                         text_bodyTemp = ""
                         result = ""
-                        tmp2 = 1
+                        nPartState = 1
                     Else
                         '改行で区切られた一行をデータとして処理する
-                        If tmp2 = 2 AndAlso (result <> "" OrElse blnIsAttachment) Then
+                        If nPartState = 2 AndAlso (result <> "" OrElse blnIsAttachment) Then
                             'データ部分
 
                             If UCase(str_ContentTransferEncoding) = "BASE64" Then
@@ -851,12 +851,12 @@ Module modMail
                             End If
                         End If
                         'ヘッダー部分
-                        If tmp2 = 1 AndAlso result = "" AndAlso TrimCrLf(text_bodyTemp) <> "" Then
+                        If nPartState = 1 AndAlso result = "" AndAlso TrimCrLf(text_bodyTemp) <> "" Then
                             ' A blank line ends a part header only once some header text is held,
                             ' so blank lines right after the delimiter stay in the header text.
                             ' This check runs before the append below, so the ending blank line is
                             ' never added.
-                            tmp2 = 2
+                            nPartState = 2
                             '>>>Content-Transfer-Encoding
                             MailHeaderAnalyzer(text_bodyTemp, _
                                                "Content-Transfer-Encoding", _
@@ -900,7 +900,7 @@ Module modMail
                             ' text/plain part without a name is taken as body text.
                             If str_FileName = "" And strCt_type = "text/plain" Then
                                 'ファイル名がなく、本文
-                                tmp2 = 2
+                                nPartState = 2
                                 text_bodyTemp = ""
                             Else
                                 If str_FileName = "" Then
@@ -913,7 +913,7 @@ Module modMail
                                         For i = 0 To ret_AttachmentFileNames.Length - 1
                                             '>>>同じファイル名が存在しなかった場合
                                             '>>>同じファイル名が存在する場合は新規作成する
-                                            If Not ret_AttachmentFileNames(i) = str_Time & "_" & tmp.ToString & "_" & str_FileName Then
+                                            If Not ret_AttachmentFileNames(i) = str_AccountID & "_" & nMailIndex.ToString & "_" & str_FileName Then
                                                 nUnmatch += 1
                                             End If
                                         Next
@@ -931,8 +931,8 @@ Module modMail
 
                                 ' Stored as <time>_<number>_<name>, for example
                                 ' "abc_12_report.pdf".
-                                ret_AttachmentFileNames(n) = str_Time & "_" & _
-                                                             tmp.ToString & "_" & _
+                                ret_AttachmentFileNames(n) = str_AccountID & "_" & _
+                                                             nMailIndex.ToString & "_" & _
                                                              str_FileName
 
                                 If Not ret_AttachmentFileNames Is Nothing AndAlso _
@@ -946,17 +946,17 @@ Module modMail
                                                 CFile.ENUM_ACCESS_MODE.BINARY_WRITE, _
                                                 CFile.ENUM_ENCODING_NAME.SHIFT_JIS)
                                     n = n + 1
-                                    tmp2 = 2
+                                    nPartState = 2
                                     text_bodyTemp = ""
                                 End If
                             End If
                         End If
                         '>>>最初の境界識別子(boundery)が見つかった
-                        If tmp2 = 0 And result = str_Boundery Then
+                        If nPartState = 0 And result = str_Boundery Then
                             result = ""
                             text_bodyTemp = ""
-                            tmp2 = 1
-                        ElseIf tmp2 = 1 Then
+                            nPartState = 1
+                        ElseIf nPartState = 1 Then
                             'ヘッダー
                             text_bodyTemp = text_bodyTemp & result & vbCrLf
                         End If

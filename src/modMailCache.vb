@@ -99,7 +99,6 @@ Module modMailCache
     ''' </summary>
     Public Sub WriteMCC(ByVal strFile As String, ByRef c As CMailHeaderCache)
         Dim nI As Integer
-        Dim strValue As String
         Dim strData As String
 
         ' HEADER
@@ -116,8 +115,7 @@ Module modMailCache
                 ' Date parts are not zero padded; ReadMCC accepts this because it splits on "-".
                 strTemp = New String() {.Items(nI).ModifiedDate.Year, "-", .Items(nI).ModifiedDate.Month, "-", .Items(nI).ModifiedDate.Day, "-", .Items(nI).ModifiedDate.Hour, "-", .Items(nI).ModifiedDate.Minute, "-", .Items(nI).ModifiedDate.Second}
             End With
-            strValue = String.Concat(strTemp)
-            AddKeyValueLine(strData, "ModifiedDate", strValue)
+            AddKeyValueLine(strData, "ModifiedDate", String.Concat(strTemp))
 
             AddKeyValueLine(strData, "Header", EncryptString(c.Items(nI).Header, "X"))
         Next
@@ -144,9 +142,9 @@ Module modMailCache
         Dim c As CMailHeaderCache
 
         ' One cache file per ID, under the Cache folder relative to the current directory.
-        Dim strFileXML As String = "Cache\" + strID + ".dat"
+        Dim strFile As String = "Cache\" + strID + ".dat"
 
-        ReadMCC(strFileXML, c)
+        ReadMCC(strFile, c)
 
 
         If nContentLength > 0 Then  ' add X-Content-Length
@@ -206,15 +204,15 @@ Module modMailCache
             End If
         End If
 
-        WriteMCC(strFileXML, c)
+        WriteMCC(strFile, c)
 
     End Function
 
     Function FindCache_UIDL(ByRef Account As CMailAccountManager.CMailAccount, ByVal strUIDL As String, ByRef ret_MailIndex As Integer, ByRef ret_MailID As String, ByRef ret_Header As String) As Boolean
-        Dim strFileXML As String = "Cache\" + Account.SystemID + ".dat"
+        Dim strFile As String = "Cache\" + Account.SystemID + ".dat"
 
         Dim c As CMailHeaderCache
-        ReadMCC(strFileXML, c)
+        ReadMCC(strFile, c)
 
         If c Is Nothing Then Return False
         If c.Items Is Nothing Then Return False
@@ -261,10 +259,10 @@ Module modMailCache
     End Sub
 
     Function FindCache_MailID(ByRef Account As CMailAccountManager.CMailAccount, ByVal strMailID As String, ByRef ret_MailIndex As Integer, ByRef ret_Header As String) As Boolean
-        Dim strFileXML As String = "Cache\" + Account.SystemID + ".dat"
+        Dim strFile As String = "Cache\" + Account.SystemID + ".dat"
 
         Dim c As CMailHeaderCache
-        ReadMCC(strFileXML, c)
+        ReadMCC(strFile, c)
 
         If c Is Nothing Then Return False
         If c.Items Is Nothing Then Return False
@@ -290,10 +288,10 @@ Module modMailCache
 
     Function ReadCache_MailData(ByVal Account As CMailAccountManager.CMailAccount, ByVal strMailID As String, ByRef ret_Message As String) As Boolean
 
-        Dim strFileXML As String = "Cache\" + Account.SystemID + ".dat"
+        Dim strFile As String = "Cache\" + Account.SystemID + ".dat"
 
         Dim c As CMailHeaderCache
-        ReadMCC(strFileXML, c)
+        ReadMCC(strFile, c)
 
         If c Is Nothing Then Return False
         If c.Items Is Nothing Then Return False

@@ -39,7 +39,7 @@ Module modQreki
         End If
 
         '日の干支: 1900/1/1 が甲戌 (60 周期の 10 番目)
-        Dim n As Integer = CInt((d.Date - New Date(1900, 1, 1)).Days Mod 60)
+        Dim n As Integer = (d.Date - New Date(1900, 1, 1)).Days Mod 60
         n = (n + 10 + 60) Mod 60
 
         ret.Add(strRokuyou, "六曜")

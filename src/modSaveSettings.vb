@@ -86,8 +86,8 @@ Module modSaveSettings
         End Try
 
 
-        Dim isXMLLoaded As Boolean
-        isXMLLoaded = False
+        Dim isDatLoaded As Boolean
+        isDatLoaded = False
         Try
             If g_MailAccountManager.Count = 0 Then
 
@@ -107,7 +107,7 @@ Module modSaveSettings
                                 Case 2.0!
                                     mailacc.Password = DecryptString(mailacc.Password, "ENCRYPTION_KEY_PLACEHOLDER")
                                     g_MailAccountManager.Add(mailacc)
-                                    isXMLLoaded = True
+                                    isDatLoaded = True
                             End Select
                         End If
                     Catch

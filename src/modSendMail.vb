@@ -4,13 +4,12 @@ Module modSendMail
     Public Function Sendmail(ByVal strHost As String, ByVal strUserName As String, ByVal strFrom As String, ByVal strTo As String, ByVal strMailMessage As String, Optional ByVal nPort As Integer = 25, Optional ByVal bResultOnly As Boolean = False, Optional ByRef ret_Result As String = "") As SENDMAIL_RESULTS
         Dim bError As Boolean
         Dim strReceive As String
-        Dim strJis As String
-        Dim strToHeader2 As String
+        Dim strComposedMessage As String
         Dim astr(5) As String
         Dim i As Integer
         Dim j As Integer
         Dim nLast As Integer
-        Dim strJump As String
+        Dim strChar As String
         Dim iStream As NetworkStream
         Dim Site1 As New TcpClient()
         Dim cCharCode As Integer
@@ -57,8 +56,8 @@ Module modSendMail
                 nLast = strTarget.ToCharArray().Length - 1
 
                 For j = 0 To nLast
-                    strJump = strTarget.Chars(j)
-                    cCharCode = Asc(strJump)
+                    strChar = strTarget.Chars(j)
+                    cCharCode = Asc(strChar)
 
                     ' Characters 31 to 126 are copied as they are. Any other run becomes one
                     ' encoded word, so "Re: 日本" keeps "Re: " and encodes "日本".
@@ -68,10 +67,10 @@ Module modSendMail
 
                             strToHeaderEncoding &= ToHeaderEncoding(strNonAsciiJis)
 
-                            strToHeaderEncoding &= strJump
+                            strToHeaderEncoding &= strChar
                             nStartOfNonAscii = -1
                         Else
-                            strToHeaderEncoding &= strJump
+                            strToHeaderEncoding &= strChar
                         End If
                     Else
                         If nStartOfNonAscii = -1 Then nStartOfNonAscii = j
@@ -95,12 +94,10 @@ Module modSendMail
 
         ' ISO-2022-JP output is 7-bit, so reading it back as UTF-8 and later sending it as ASCII
         ' keeps every byte.
-        strJis = ToJISW_Text(strBodyJis)
-
-        strToHeader2 = strToHeaderUtf8 & vbCrLf & vbCrLf & strJis
+        strComposedMessage = strToHeaderUtf8 & vbCrLf & vbCrLf & ToJISW_Text(strBodyJis)
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-        ret_Result = strToHeader2
+        ret_Result = strComposedMessage
         ' ret_Result is filled before this point, so the composed message is returned even when
         ' nothing is sent.
         If bResultOnly Then Site1.Close() : Return SENDMAIL_RESULTS.SUCCESS
@@ -128,7 +125,7 @@ Module modSendMail
                             If Recv(Site1, strReceive, 354) Then
                                 ' Send appends CRLF after ".", so the message ends with CRLF "."
                                 ' CRLF.
-                                Send(Site1, strToHeader2 & vbCrLf & ".")
+                                Send(Site1, strComposedMessage & vbCrLf & ".")
 
                                 If Recv(Site1, strReceive, 250) Then bError = False
                             End If
@@ -156,7 +153,6 @@ Module modSendMail
 
     Private Function Recv(ByVal tcp As TcpClient, ByRef ret_Responce As String, ByVal nNumber As Integer) As Boolean
         Dim iStream As NetworkStream
-        Dim s As String
 
         Try
             iStream = tcp.GetStream()
@@ -174,8 +170,7 @@ Module modSendMail
                 lines = Split(ret_Responce, vbCrLf)
             Loop Until ret_Responce.EndsWith(vbCrLf) AndAlso Mid(lines(lines.Length - 2), 4, 1) <> "-"
 
-            s = " > " & ret_Responce.Substring(0, ret_Responce.Length - 2).Replace(vbCrLf, vbCrLf & " > ")
-            Info(s)
+            Info(" > " & ret_Responce.Substring(0, ret_Responce.Length - 2).Replace(vbCrLf, vbCrLf & " > "))
 
             ' Only the first three characters are compared: "250 OK" matches 250. A short or
             ' failed read gives False.

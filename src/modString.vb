@@ -71,7 +71,7 @@ Module modString
         ts.wSecond = d.Second
         ts.wMilliseconds = d.Millisecond
 
-        Dim strDate As String
+        Dim strFormat As String
         Dim bufstr As StringBuilder
         Dim ret As Integer, fmt As Integer
         Dim dwFlags As Integer
@@ -86,17 +86,17 @@ Module modString
         Dim sDate As String
 
         If bDate Then
-            strDate = Nothing
+            strFormat = Nothing
 
             'get the required buffer size
             bufstr = New StringBuilder(254)
             dwFlags = 0
 
-            ret = GetDateFormat(LOCALE_USER_DEFAULT, fmt, ts, strDate, bufstr, dwFlags)
+            ret = GetDateFormat(LOCALE_USER_DEFAULT, fmt, ts, strFormat, bufstr, dwFlags)
 
             'now use the required buffer size
             bufstr = New StringBuilder(ret)
-            ret = GetDateFormat(LOCALE_USER_DEFAULT, fmt, ts, strDate, bufstr, ret)
+            ret = GetDateFormat(LOCALE_USER_DEFAULT, fmt, ts, strFormat, bufstr, ret)
             ' ret counts the terminating null: a ret of 11 keeps 10 characters.
             sDate = Mid$(bufstr.ToString(), 1, ret - 1)
 
@@ -107,13 +107,13 @@ Module modString
         If bTime Then
             'now get the time in the correct buffer this time
             dwFlags = 0
-            strDate = Nothing
+            strFormat = Nothing
 
             'get the required buffer size
             bufstr = New StringBuilder(254)
-            ret = GetTimeFormat(LOCALE_USER_DEFAULT, dwFlags, ts, strDate, bufstr, dwFlags)
+            ret = GetTimeFormat(LOCALE_USER_DEFAULT, dwFlags, ts, strFormat, bufstr, dwFlags)
             bufstr = New StringBuilder(ret)
-            ret = GetTimeFormat(LOCALE_USER_DEFAULT, dwFlags, ts, strDate, bufstr, ret)
+            ret = GetTimeFormat(LOCALE_USER_DEFAULT, dwFlags, ts, strFormat, bufstr, ret)
             sTime = Mid$(bufstr.ToString(), 1, ret - 1)
 
             ' sDate is Nothing when bDate is False. VB compares Nothing equal to "", so no space
@@ -172,7 +172,7 @@ Module modString
         Try
             bytData = Encoding.UTF8.GetBytes(s1) 'URLモードは面倒なので、無しに。
             ' The JIS bytes are 7-bit, so they survive the trip through UTF-8.
-            ret_data = Encoding.GetEncoding(50220).GetString(bytData)
+            ret_data = Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.ISO2022JP_JIS).GetString(bytData)
         Catch
             Return False
         End Try
@@ -186,7 +186,7 @@ Module modString
         If s1 = "" Then Return False
 
         Try
-            ret_data = Encoding.GetEncoding(50220).GetBytes(s1) 'URLモードは面倒なので、無しに。
+            ret_data = Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.ISO2022JP_JIS).GetBytes(s1) 'URLモードは面倒なので、無しに。
         Catch
             Return False
         End Try
@@ -195,17 +195,16 @@ Module modString
     End Function
 
     Public Function ToJISW_Text(ByVal strText As String) As String
-        ToJISW_Text = Encoding.UTF8.GetString(Encoding.GetEncoding(50220).GetBytes(strText))
+        ToJISW_Text = Encoding.UTF8.GetString(Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.ISO2022JP_JIS).GetBytes(strText))
     End Function
 
     Public Function ToJISW_Bytes(ByVal strText As String) As Byte()
-        ToJISW_Bytes = Encoding.GetEncoding(50220).GetBytes(strText)
+        ToJISW_Bytes = Encoding.GetEncoding(CFile.ENUM_ENCODING_NAME.ISO2022JP_JIS).GetBytes(strText)
     End Function
 
     Public Function ToHeaderEncoding(ByVal strPlain As String) As String
-        Dim abRaw() As Byte = ToJISW_Bytes(strPlain)
         ' For example, "A" encodes as "=?ISO-2022-JP?B?QQ==?=".
-        ToHeaderEncoding = "=?ISO-2022-JP?B?" & toBase64(abRaw) & "?="
+        ToHeaderEncoding = "=?ISO-2022-JP?B?" & toBase64(ToJISW_Bytes(strPlain)) & "?="
 
     End Function
 
@@ -291,13 +290,13 @@ Module modString
     End Function
 
 
-    Public Function Strings(ByVal s As String, ByVal count As Integer) As String
+    Public Function RepeatString(ByVal s As String, ByVal count As Integer) As String
         Dim s2 As String = ""
         ' A count of zero or less gives "".
         For i As Integer = 1 To count
             s2 &= s
         Next
-        Strings = s2
+        RepeatString = s2
     End Function
 
 

@@ -77,9 +77,9 @@ Module modVirusCheck
             For i As Integer = 0 To g_VirusPatterns.Length - 1
                 Try
                     Dim strPattern As String = g_VirusPatterns(i)
-                    Dim red As Integer = InStr(strPattern, ";", CompareMethod.Text)
-                    If red > 0 Then
-                        strPattern = Mid(strPattern, 1, red - 1)
+                    Dim nCommentPos As Integer = InStr(strPattern, ";", CompareMethod.Text)
+                    If nCommentPos > 0 Then
+                        strPattern = Mid(strPattern, 1, nCommentPos - 1)
                     End If
                     strPattern = Trim(strPattern)
                     If strPattern = "" Then Continue For
