@@ -56,13 +56,13 @@ Public Class CFileInfo
                     cleIcons.Add(ix, strExt)
                 End If
             End If
-            Dim strStr() As String = Split(strFilePath, "\")
+            Dim strPathParts() As String = Split(strFilePath, "\")
             ' The name is split on "_" into at most 3 parts, and the last part is shown. For
             ' example, "12_3_report_v2.pdf" shows "report_v2.pdf", "a_b.txt" shows "b.txt", and a
             ' name with no underscore is shown whole.
-            Dim strStr2() As String = Split(strStr(UBound(strStr)), "_", 3)
+            Dim strNameParts() As String = Split(strPathParts(UBound(strPathParts)), "_", 3)
             Dim nFileSize As Integer = toKB(FileLen(strFilePath))
-            Dim strFileName As String = strStr2(UBound(strStr2))
+            Dim strFileName As String = strNameParts(UBound(strNameParts))
             Dim lvi As ListViewItem = oListView.Items.Add(strFileName & "(" & nFileSize & "KB)", ix)
             ' Tag keeps the full path, because the shown text is shortened.
             lvi.Tag = strFilePath

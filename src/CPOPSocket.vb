@@ -129,18 +129,18 @@ Public Class CPOPSocket
             Dim s() As String = Split(strFirstMessage, " ")
             Dim strSecureToken As String = s(s.Length - 1)
             strSecureToken = Replace(strSecureToken, vbCrLf, "")
-            Dim MD5Result() As Byte
+            Dim HashResult() As Byte
             Select Case Account.Algorithm
                 Case CMailAccountManager.CMailAccount.ENUM_APOP_ALGORITHM.MD5
                     Dim md5 As System.Security.Cryptography.MD5CryptoServiceProvider = System.Security.Cryptography.MD5.Create()
                     Dim byteValue() As Byte = System.Text.Encoding.ASCII.GetBytes(strSecureToken & Account.Password)
-                    MD5Result = md5.ComputeHash(byteValue)
+                    HashResult = md5.ComputeHash(byteValue)
                 Case CMailAccountManager.CMailAccount.ENUM_APOP_ALGORITHM.SHA1
                     Dim sha1 As System.Security.Cryptography.SHA1CryptoServiceProvider = System.Security.Cryptography.SHA1.Create()
                     Dim byteValue() As Byte = System.Text.Encoding.ASCII.GetBytes(strSecureToken & Account.Password)
-                    MD5Result = sha1.ComputeHash(byteValue)
+                    HashResult = sha1.ComputeHash(byteValue)
             End Select
-            Dim hashString As String = System.BitConverter.ToString(MD5Result)
+            Dim hashString As String = System.BitConverter.ToString(HashResult)
             hashString = Replace(hashString, "-", "")
             hashString = LCase(hashString)
             SendDataln("APOP", Account.UserName & " " & hashString)

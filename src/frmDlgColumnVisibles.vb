@@ -19,7 +19,7 @@ Public Class frmDlgColumnVisibles
     End Sub
     Public Sub List_Reset()
         Dim Index As Integer
-        Dim Bool As Boolean
+        Dim bFound As Boolean
         Dim Item As ListViewItem
         If Me.ListView1.SelectedItems.Count > 0 Then
             Index = Me.ListView1.SelectedItems(0).Index
@@ -32,14 +32,14 @@ Public Class frmDlgColumnVisibles
         Next
         ' Columns missing from the saved list are added after it, unchecked, with width 100.
         For i As Integer = 0 To g_Columns.Length - 1
-            Bool = False
+            bFound = False
             For j As Integer = 0 To g_AppSettings.MainWindow_Column_Visibles.Length - 1
                 If g_Columns(i).Name = g_AppSettings.MainWindow_Column_Visibles(j).Name Then
-                    Bool = True
+                    bFound = True
                     Exit For
                 End If
             Next
-            If Bool = False Then
+            If bFound = False Then
                 Dim ColumnContents As String() = {g_Columns(i).Name, CStr(100)}
                 Item = Me.ListView1.Items.Add(New ListViewItem(ColumnContents))
                 Item.Checked = False
@@ -49,12 +49,12 @@ Public Class frmDlgColumnVisibles
         Me.ListView1.Items(Index).Selected = True
     End Sub
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
-        Dim Bool As Boolean = (Me.ListView1.SelectedItems.Count > 0)
-        Me.btnMoveUp.Enabled = Bool
-        Me.btnMoveDown.Enabled = Bool
-        Me.btnShow.Enabled = Bool
-        Me.btnHide.Enabled = Bool
-        If Bool Then
+        Dim bSelected As Boolean = (Me.ListView1.SelectedItems.Count > 0)
+        Me.btnMoveUp.Enabled = bSelected
+        Me.btnMoveDown.Enabled = bSelected
+        Me.btnShow.Enabled = bSelected
+        Me.btnHide.Enabled = bSelected
+        If bSelected Then
             ' Up is disabled on the first row and Down on the last.
             Me.btnMoveUp.Enabled = Not ((Me.ListView1.SelectedItems(0).Index = 0))
             Me.btnMoveDown.Enabled = Not ((Me.ListView1.SelectedItems(0).Index = (Me.ListView1.Items.Count - 1)))
@@ -100,37 +100,37 @@ Public Class frmDlgColumnVisibles
     End Sub
     Private Sub btnMoveUp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMoveUp.Click
         If Me.ListView1.SelectedItems.Count <= 0 Then Exit Sub
-        Dim oItem1 As ListViewItem
-        Dim oItem1Clone As ListViewItem
+        Dim oItem As ListViewItem
+        Dim oItemClone As ListViewItem
 
         With Me.ListView1.SelectedItems(0)
             If (.Index <= 0) Then Exit Sub
             Dim iIndex As Integer = .Index
-            oItem1 = Me.ListView1.Items(iIndex)
-            oItem1Clone = CType(oItem1.Clone, ListViewItem)
+            oItem = Me.ListView1.Items(iIndex)
+            oItemClone = CType(oItem.Clone, ListViewItem)
             ' Inserting the copy pushes the original down to iIndex + 1, so removing it leaves the
             ' copy at iIndex - 1.
-            Me.ListView1.Items.Insert(iIndex - 1, oItem1Clone)
-            oItem1.Remove()
-            oItem1Clone.Selected = True
+            Me.ListView1.Items.Insert(iIndex - 1, oItemClone)
+            oItem.Remove()
+            oItemClone.Selected = True
         End With
     End Sub
     Private Sub btnMoveDown_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMoveDown.Click
         If Me.ListView1.SelectedItems.Count <= 0 Then Exit Sub
-        Dim oItem2 As ListViewItem
-        Dim oItem2Clone As ListViewItem
+        Dim oItem As ListViewItem
+        Dim oItemClone As ListViewItem
 
         With Me.ListView1.SelectedItems(0)
             If (.Index >= (Me.ListView1.Items.Count - 1)) Then Exit Sub
             Dim iIndex As Integer = .Index
-            oItem2 = Me.ListView1.Items(iIndex)
-            oItem2Clone = CType(oItem2.Clone, ListViewItem)
+            oItem = Me.ListView1.Items(iIndex)
+            oItemClone = CType(oItem.Clone, ListViewItem)
             ' The original still holds iIndex, so inserting at iIndex + 2 puts the copy at iIndex
             ' + 1 once it is removed; for example, a row at 2 is inserted at 4, row 2 is removed,
             ' and the copy sits at 3.
-            Me.ListView1.Items.Insert(iIndex + 2, oItem2Clone)
-            oItem2.Remove()
-            oItem2Clone.Selected = True
+            Me.ListView1.Items.Insert(iIndex + 2, oItemClone)
+            oItem.Remove()
+            oItemClone.Selected = True
         End With
     End Sub
     Private Sub ListView1_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles ListView1.BeforeLabelEdit
@@ -154,16 +154,16 @@ Public Class frmDlgColumnVisibles
         EditEnter()
     End Sub
     Public Sub EditEnter()
-        Dim Bool As Boolean
+        Dim bInvalid As Boolean
         Dim Data As Integer
         Try
             Data = CInt(Me.TextBox1.Text)
-        Catch : Bool = True
+        Catch : bInvalid = True
         End Try
         ' Only widths from 0 to 2000 are taken; non-numeric or out-of-range input keeps the old
         ' width, and the box is hidden either way.
-        If Data < 0 Or 2000 < Data Then Bool = True
-        If Bool = False Then
+        If Data < 0 Or 2000 < Data Then bInvalid = True
+        If bInvalid = False Then
             ' Writes to the selected row, which is the one being edited since MultiSelect is off.
             Me.ListView1.Items(Me.ListView1.SelectedItems(0).Index).SubItems(1).Text = CStr(Data)
         End If

@@ -166,10 +166,6 @@ Public Class frmDlgSetting
     Dim times() As Integer
     Dim Str(1) As String
     Dim cas As CAppSettings
-    Dim lvs As ListView
-    Dim lvf As ListView
-    Dim lvi As ListView
-    Dim cbx As ComboBox
 
     ' 通知ウィンドウバー有効
     g_FormNotify.TempSetting_Used = True
@@ -182,8 +178,7 @@ Public Class frmDlgSetting
 
 #Region "フォントと背景色 初期化"
 
-    lvf = lvwFont
-    With lvf
+    With lvwFont
       .HideSelection = False
       .MultiSelect = False
       .View = View.Details
@@ -193,7 +188,6 @@ Public Class frmDlgSetting
       ' ヘッダーの設定
       .Columns.Add("項目名", 240, HorizontalAlignment.Left)
     End With
-    lvf = Nothing
 
     ' 自動幅にする
     lvwFont.Columns(0).Width = -2
@@ -206,8 +200,7 @@ Public Class frmDlgSetting
 
 #Region "アイコン 初期化"
 
-    lvi = lvwIcon
-    With lvi
+    With lvwIcon
       .HideSelection = False
       .MultiSelect = False
       .View = View.Details
@@ -222,7 +215,6 @@ Public Class frmDlgSetting
       .Columns.Add("項目名", 180, HorizontalAlignment.Left)
       .Columns.Add("ファイルパス", 220, HorizontalAlignment.Left)
     End With
-    lvi = Nothing
 
     ' ボタンを無効化
     btnIcon_ChangeFile.Enabled = False
@@ -231,8 +223,7 @@ Public Class frmDlgSetting
 
 #Region "サウンド 初期化"
 
-    lvs = lvwSound
-    With lvs
+    With lvwSound
       .HideSelection = False
       .MultiSelect = False
       .View = View.Details
@@ -244,7 +235,6 @@ Public Class frmDlgSetting
       .Columns.Add("項目名", 180, HorizontalAlignment.Left)
       .Columns.Add("ファイルパス", 220, HorizontalAlignment.Left)
     End With
-    lvs = Nothing
 
     ' ボタンを無効化
     btnSound_ChangeFile.Enabled = False
@@ -272,8 +262,7 @@ Public Class frmDlgSetting
 
 #Region "LED通知"
 
-    cbx = cmbNotifyLED_Pattern
-    With cbx
+    With cmbNotifyLED_Pattern
       .Items.Add("NumLock を点滅する")
       .Items.Add("CapsLock を点滅する")
       .Items.Add("ScrollLock を点滅する")
@@ -282,7 +271,6 @@ Public Class frmDlgSetting
       .Items.Add("CapsLock と ScrollLock を点滅する")
       .Items.Add("すべてを点滅する")
     End With
-    cbx = Nothing
 
 #End Region
 
@@ -414,24 +402,16 @@ Public Class frmDlgSetting
 
 #End Region
 
-    lvi = lvwIcon
-
     ' アイコンウィンドウのセットアップ
     Setup_Icon()
 
-    lvi = Nothing
-
 #Region "サウンドのセット"
-    lvs = lvwSound
-
     With g_AppSettings
-      lvs.Items.Add(New ListViewItem(New String() {"新着メール", .Sound_NewMail})).Checked = .Sound_UseNewMail
+      lvwSound.Items.Add(New ListViewItem(New String() {"新着メール", .Sound_NewMail})).Checked = .Sound_UseNewMail
     End With
 
     ' 幅の調整
-    lvs.Columns(1).Width = -2
-
-    lvs = Nothing
+    lvwSound.Columns(1).Width = -2
 #End Region
 
     chkNotifyLED_Use.Checked = g_AppSettings.NotifyLED_Use
@@ -547,7 +527,7 @@ Public Class frmDlgSetting
     End If
 
     ' Row 4 is the fixed-pitch preview font, so only fixed-pitch faces are offered.
-    If CInt(lvwFont.SelectedItems(0).Index) = 4 Then
+    If lvwFont.SelectedItems(0).Index = 4 Then
       cd.FixedPitchOnly = True
     End If
 
@@ -611,7 +591,7 @@ Public Class frmDlgSetting
     fc = CType(lvwFont.SelectedItems(0).Tag, CAppSettings.FontAndColor)
     ' Row 5 has no colours of its own, so a background change is made on row 4 and shows in both
     ' preview rows.
-    If CInt(lvwFont.SelectedItems(0).Index) = 5 Then
+    If lvwFont.SelectedItems(0).Index = 5 Then
       fc = CType(lvwFont.Items(4).Tag(), CAppSettings.FontAndColor)
     End If
 
@@ -621,7 +601,7 @@ Public Class frmDlgSetting
     If cd.ShowDialog() = DialogResult.OK Then
       fc.BackColor = cd.Color
 
-      If CInt(lvwFont.SelectedItems(0).Index) = 5 Then
+      If lvwFont.SelectedItems(0).Index = 5 Then
         lvwFont.Items(4).Tag = fc
       Else
         lvwFont.SelectedItems(0).Tag = fc
@@ -731,7 +711,7 @@ Public Class frmDlgSetting
     If lvwFont.SelectedItems.Count <= 0 Then Exit Sub
 
     ' Row 5 is previewed with its own face name on row 4's size, style and colours.
-    If CInt(lvwFont.SelectedItems(0).Index) = 5 Then
+    If lvwFont.SelectedItems(0).Index = 5 Then
       ' 座標プレビューの場合
       Dim fc As CAppSettings.FontAndColor = CType(lvwFont.SelectedItems(0).Tag, CAppSettings.FontAndColor)
       Dim fc1 As CAppSettings.FontAndColor = CType(lvwFont.Items(4).Tag, CAppSettings.FontAndColor)
@@ -1020,10 +1000,10 @@ Public Class frmDlgSetting
   ''' <summary>
   ''' 通知ウィンドウ非表示
   ''' </summary>
-  Sub SetNotifyWnd_AutoHideen(Optional ByVal bb As Boolean = True)
+  Sub SetNotifyWnd_AutoHideen(Optional ByVal bAutoShow As Boolean = True)
     Dim flg As Boolean
 
-    flg = chkNotifyWnd_AutoHideen.Checked And bb
+    flg = chkNotifyWnd_AutoHideen.Checked And bAutoShow
 
     txtNotifyWnd_ShowWaitTime.Enabled = flg
     Label11.Enabled = flg
@@ -1055,20 +1035,19 @@ Public Class frmDlgSetting
   ''' Refills the icon list from g_AppSettings in the fixed row order that btnOK reads by position.
   ''' </summary>
   Public Sub Setup_Icon()
-    Dim WaitSetup As Boolean
+    Dim bImageAdded As Boolean
     Dim img As Image
-    Dim lvi As ListView = lvwIcon
     Dim Index As Integer = -1
     Dim ars() As String
     Dim iml As ImageList.ImageCollection
 
-    lvi.Items.Clear()
+    lvwIcon.Items.Clear()
     iml = iglIcon.Images
     iml.Clear()
 
 #Region "タスクトレイ - 待機中"
 
-    WaitSetup = False
+    bImageAdded = False
     img = Nothing
 
     Try
@@ -1077,7 +1056,7 @@ Public Class frmDlgSetting
       ' Index counts only images that loaded; if the waiting icon fails and the communication icon
       ' loads, Index goes from -1 to 0 and row 1 gets image 0.
       Index = Index + 1
-      WaitSetup = True
+      bImageAdded = True
     Catch
 
     End Try
@@ -1085,7 +1064,7 @@ Public Class frmDlgSetting
     ' The row is added even when its image fails, so the six rows always exist.
     lvwIcon.Items.Add(New ListViewItem(New String() {"タスクトレイ - 待機中", g_AppSettings.Icon_Waiting}))
     Try
-      If WaitSetup = True Then
+      If bImageAdded = True Then
 
         lvwIcon.Items(0).ImageIndex = Index
       End If
@@ -1096,21 +1075,21 @@ Public Class frmDlgSetting
 
 #Region "タスクトレイ - 通信中"
 
-    WaitSetup = False
+    bImageAdded = False
     img = Nothing
 
     Try
       img = New Bitmap(g_AppSettings.Icon_Communication)
       iml.Add(img)
       Index = Index + 1
-      WaitSetup = True
+      bImageAdded = True
     Catch
 
     End Try
 
     lvwIcon.Items.Add(New ListViewItem(New String() {"タスクトレイ - 通信中", g_AppSettings.Icon_Communication}))
     Try
-      If WaitSetup = True Then
+      If bImageAdded = True Then
 
         lvwIcon.Items(1).ImageIndex = Index
       End If
@@ -1122,20 +1101,20 @@ Public Class frmDlgSetting
 
 #Region "タスクトレイ - 新着メール"
 
-    WaitSetup = False
+    bImageAdded = False
 
     Try
       img = New Bitmap(g_AppSettings.Icon_NewMail)
       iml.Add(img)
       Index = Index + 1
-      WaitSetup = True
+      bImageAdded = True
     Catch
 
     End Try
 
     lvwIcon.Items.Add(New ListViewItem(New String() {"タスクトレイ - 新着メール", g_AppSettings.Icon_NewMail}))
     Try
-      If WaitSetup = True Then
+      If bImageAdded = True Then
 
         lvwIcon.Items(2).ImageIndex = Index
       End If
@@ -1146,20 +1125,20 @@ Public Class frmDlgSetting
 
 #Region "着信メールリスト - 新着メール"
 
-    WaitSetup = False
+    bImageAdded = False
 
     Try
       img = New Bitmap(g_AppSettings.Icon_MailList_NewMail)
       iml.Add(img)
       Index = Index + 1
-      WaitSetup = True
+      bImageAdded = True
     Catch
 
     End Try
 
     lvwIcon.Items.Add(New ListViewItem(New String() {"着信メールリスト - 新着メール", g_AppSettings.Icon_MailList_NewMail}))
     Try
-      If WaitSetup = True Then
+      If bImageAdded = True Then
 
         lvwIcon.Items(3).ImageIndex = Index
       End If
@@ -1170,20 +1149,20 @@ Public Class frmDlgSetting
 
 #Region "着信メールリスト - 添付"
 
-    WaitSetup = False
+    bImageAdded = False
 
     Try
       img = New Bitmap(g_AppSettings.Icon_MailList_Attachment)
       iml.Add(img)
       Index = Index + 1
-      WaitSetup = True
+      bImageAdded = True
     Catch
 
     End Try
 
     lvwIcon.Items.Add(New ListViewItem(New String() {"着信メールリスト - 添付", g_AppSettings.Icon_MailList_Attachment}))
     Try
-      If WaitSetup = True Then
+      If bImageAdded = True Then
 
         lvwIcon.Items(4).ImageIndex = Index
       End If
@@ -1194,20 +1173,20 @@ Public Class frmDlgSetting
 
 #Region "着信メールリスト - 重要度"
 
-    WaitSetup = False
+    bImageAdded = False
 
     Try
       img = New Bitmap(g_AppSettings.Icon_MailList_Priority)
       iml.Add(img)
       Index = Index + 1
-      WaitSetup = True
+      bImageAdded = True
     Catch
 
     End Try
 
     lvwIcon.Items.Add(New ListViewItem(New String() {"着信メールリスト - 重要度", g_AppSettings.Icon_MailList_Priority}))
     Try
-      If WaitSetup = True Then
+      If bImageAdded = True Then
 
         lvwIcon.Items(5).ImageIndex = Index
       End If
@@ -1223,8 +1202,6 @@ Public Class frmDlgSetting
     Catch
 
     End Try
-
-    lvi = Nothing
 
   End Sub
 
