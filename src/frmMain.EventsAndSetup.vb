@@ -15,9 +15,10 @@ Partial Public Class frmMain
 
             '隠す
             Me.Hide()
-            ' h marks the first hide in this run; only that hide may show the resident balloon.
-            If h = False Then
-                h = True
+            ' m_bHiddenOnce marks the first hide in this run; only that hide may show the resident
+            ' balloon.
+            If m_bHiddenOnce = False Then
+                m_bHiddenOnce = True
                 bFirstHide = True
             End If
 
@@ -266,23 +267,23 @@ Partial Public Class frmMain
     Private Sub ToolBar1_ButtonClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar1.ButtonClick
         'ImageIndex でボタンを識別；手間いらず
         Select Case e.Button.ImageIndex
-            Case 1  '"メール取集("
+            Case TOOLBAR_BUTTONS.MAILCHECK  '"メール取集("
                 mnuCommandMailCheck.PerformClick()
-            Case 2  '"開く("
+            Case TOOLBAR_BUTTONS.OPENMAIL  '"開く("
                 mnuCommandOpenMail.PerformClick()
-            Case 3  '"名前を指定して保存..("
+            Case TOOLBAR_BUTTONS.SAVEAS  '"名前を指定して保存..("
                 mnuFileMailSaveAs.PerformClick()
-            Case 4  '"メールを削除("
+            Case TOOLBAR_BUTTONS.DELETEMAIL  '"メールを削除("
                 mnuCommandDeleteMail.PerformClick()
-            Case 5  '"除外リスト("
+            Case TOOLBAR_BUTTONS.IGNOREMAIL  '"除外リスト("
                 mnuViewIgnoreMailConditional.PerformClick()
-            Case 6  '"アカウント設定("
+            Case TOOLBAR_BUTTONS.MAILACCOUNT  '"アカウント設定("
                 mnuViewAccount.PerformClick()
-            Case 7  '"設定("
+            Case TOOLBAR_BUTTONS.SETTING  '"設定("
                 mnuViewSetting.PerformClick()
-            Case 8  '"ヘルプ("
+            Case TOOLBAR_BUTTONS.ABOUT  '"ヘルプ("
                 mnuHelpAbout.PerformClick()
-            Case 9
+            Case TOOLBAR_BUTTONS.SHELLMAILER
                 mnuViewShellMailer.PerformClick()
             Case Else
         End Select
@@ -470,7 +471,7 @@ Partial Public Class frmMain
         For nIndex = 0 To Me.ToolBar1.Buttons.Count - 1
             btn = Me.ToolBar1.Buttons(nIndex)
             Select Case btn.ImageIndex
-                Case 2, 3, 4
+                Case TOOLBAR_BUTTONS.OPENMAIL, TOOLBAR_BUTTONS.SAVEAS, TOOLBAR_BUTTONS.DELETEMAIL
                     btn.Enabled = bValue
             End Select
         Next
@@ -632,7 +633,7 @@ Partial Public Class frmMain
         Dim btn As System.Windows.Forms.ToolBarButton
 
         For Each btn In Me.ToolBar1.Buttons
-            If btn.ImageIndex = 1 Then
+            If btn.ImageIndex = TOOLBAR_BUTTONS.MAILCHECK Then
                 btn.DropDownMenu = _
                     New System.Windows.Forms.ContextMenu(m_Menus_Account3)
             ElseIf Not btn.DropDownMenu Is Nothing Then
@@ -660,7 +661,7 @@ Partial Public Class frmMain
                 ' Buttons without a tooltip get no caption; image 9 gets a fixed caption instead
                 ' of its tooltip.
                 If Me.ToolBar1.Buttons(nButton).ToolTipText <> "" Then
-                    If Me.ToolBar1.Buttons(nButton).ImageIndex = 9 Then
+                    If Me.ToolBar1.Buttons(nButton).ImageIndex = TOOLBAR_BUTTONS.SHELLMAILER Then
                         Me.ToolBar1.Buttons(nButton).Text = "メーラー"
                     Else
                         Me.ToolBar1.Buttons(nButton).Text = Me.ToolBar1.Buttons(nButton).ToolTipText

@@ -311,9 +311,9 @@ Partial Public Class frmMain
 
 
 
-		Dim menu1 As CIconMenuItem
+		Dim mnuTrayInterval As CIconMenuItem
 
-		menu1 = New CIconMenuItem(mnuEasyOptionAutoMailCheckInterval.Text)
+		mnuTrayInterval = New CIconMenuItem(mnuEasyOptionAutoMailCheckInterval.Text)
 
 
 
@@ -323,7 +323,7 @@ Partial Public Class frmMain
 		' This is a second, parallel set of interval items for the tray menu. It is indexed the
 		' same as m_Menus_Interval1, so both arrays must keep the same length and order.
 		For w As Integer = 0 To UBound(m_Intervals)
-			m_Menus_Interval2(w) = menu1.MenuItems.Add("")
+			m_Menus_Interval2(w) = mnuTrayInterval.MenuItems.Add("")
 			m_Menus_Interval2(w).Text = ConvSecondToTimeString(m_Intervals(w))
 			AddHandler m_Menus_Interval2(w).Click, AddressOf mnuMenus_Interval_Click
 			AddHandler m_Menus_Interval2(w).Select, AddressOf mnuMenus_Interval_Select
@@ -339,7 +339,7 @@ Partial Public Class frmMain
 		' created just before.
 		mnuTaskTray2(3) = mnuTasktrayMailCheckAt
 		mnuTaskTray2(4) = New CIconMenuItem("--")
-		mnuTaskTray2(5) = menu1
+		mnuTaskTray2(5) = mnuTrayInterval
 		mnuTaskTray2(6) = New CIconMenuItem("--")
 		mnuTaskTray2(7) = New CIconMenuItem(mnuViewShellMailer.Text)
 		mnuTaskTray2(8) = New CIconMenuItem("--")
@@ -534,8 +534,8 @@ Partial Public Class frmMain
 	Public Sub CreateShortcutFile()
 
 		' k makes the prompt appear at most once per run.
-		If k Then Exit Sub
-		k = True
+		If m_bShortcutAsked Then Exit Sub
+		m_bShortcutAsked = True
 
 		' The version is stored before asking, so a "No" answer also suppresses the prompt until a
 		' higher version runs, as the message text promises.

@@ -24,9 +24,8 @@ Partial Public Class frmMain
         Dim i, u As Integer
         Dim bCheckLimit As Boolean
         Dim g As Graphics
-        Dim m_hdc As IntPtr
+        Dim hdc As IntPtr
         Dim backupString As String
-        Dim tmp1, tmp2 As String
 
         ' The count comes from UBound plus 1; for example, indices 0 to 6 give 7 mails.
         strTitle = CStr(UBound(m_NewMails) + 1) & "件の" & "新着メールがあります"
@@ -41,20 +40,18 @@ Partial Public Class frmMain
         End If
 
         g = Me.CreateGraphics
-        m_hdc = g.GetHdc
+        hdc = g.GetHdc
 
         strInfo = ""
         backupString = ""
         For i = 0 To u
             strFrom = m_NewMails(i).From
-            strFrom = GetEndEllipsisText(m_hdc, strFrom, 280)
-            tmp1 = strFrom
-            strFrom = tmp1.TrimEnd(CType(vbNullChar, Char))
+            strFrom = GetEndEllipsisText(hdc, strFrom, 280)
+            strFrom = strFrom.TrimEnd(CType(vbNullChar, Char))
 
             strSubject = m_NewMails(i).Subject
-            strSubject = GetEndEllipsisText(m_hdc, strSubject, 280)
-            tmp2 = strSubject
-            strSubject = tmp2.TrimEnd(CType(vbNullChar, Char))
+            strSubject = GetEndEllipsisText(hdc, strSubject, 280)
+            strSubject = strSubject.TrimEnd(CType(vbNullChar, Char))
 
             ' The text is saved before appending so an entry that is too long can be removed
             ' without leaving a partial line.
@@ -80,7 +77,7 @@ Partial Public Class frmMain
                 strInfo = strInfo & vbCrLf              '末尾に改行を付けない
             End If
         Next
-        g.ReleaseHdc(m_hdc)
+        g.ReleaseHdc(hdc)
         g.Dispose()
 
         If bCheckLimit Then
@@ -206,14 +203,14 @@ Partial Public Class frmMain
         ' The counter gives each open window a unique key, so the entry can be removed after its
         ' dialog closes. m_clePreviewWindows must exist before this runs.
         m_PreviewWindowIndex += 1
-        Dim key1 As String = "ID:" & m_PreviewWindowIndex.ToString
-        m_clePreviewWindows.Add(frmNewPreview, key1, Nothing, Nothing)
+        Dim strKey As String = "ID:" & m_PreviewWindowIndex.ToString
+        m_clePreviewWindows.Add(frmNewPreview, strKey, Nothing, Nothing)
 
         ' The window is shown far off-screen while it is filled. The location is set again after
         ' Show, since showing can apply the form's start position.
-        frmNewPreview.Location = New Point(-2147483648, -2147483648)
+        frmNewPreview.Location = New Point(Integer.MinValue, Integer.MinValue)
         frmNewPreview.Show()
-        frmNewPreview.Location = New Point(-2147483648, -2147483648)
+        frmNewPreview.Location = New Point(Integer.MinValue, Integer.MinValue)
         frmNewPreview.ListView1.Items.Clear()
 
 
@@ -278,7 +275,7 @@ Partial Public Class frmMain
 
         Try
             ' A key that is already gone is ignored.
-            m_clePreviewWindows.Remove(key1)
+            m_clePreviewWindows.Remove(strKey)
         Catch
         End Try
 
@@ -292,7 +289,6 @@ Partial Public Class frmMain
         ' sets one.
         Static nIcon As Integer = -1                    '最後に設定したIcon
         Dim nNewIcon As Integer
-        Dim strGetIcon As String
         Dim icoIcon As Icon
 
         Try
@@ -311,8 +307,7 @@ Partial Public Class frmMain
         Catch
             ' If a configured icon fails to load, a transparent icon is used so the tray entry
             ' stays in place.
-            strGetIcon = Application.StartupPath & "\Resource\transparent.ico"     '透過1pxアイコンを使用、またはもしもアイコンが消えても・・・
-            icoIcon = New Icon(strGetIcon)
+            icoIcon = New Icon(Application.StartupPath & "\Resource\transparent.ico")     '透過1pxアイコンを使用、またはもしもアイコンが消えても・・・
             nNewIcon = 0
         End Try
 
@@ -356,9 +351,7 @@ Partial Public Class frmMain
             ' This relative path is resolved against the current directory.
             Dim strFilePath As String = "Log\pop.log"
 
-            Dim strLines() As String
-            strLines = RichTextBox1.Lines
-            modFile.FileAppend(strFilePath, Join(strLines, vbCrLf))
+            modFile.FileAppend(strFilePath, Join(RichTextBox1.Lines, vbCrLf))
         End If
         ' The log box is cleared even when file output is off, so log text never builds up.
         RichTextBox1.Text = ""
@@ -439,9 +432,9 @@ Partial Public Class frmMain
         Dim i As Integer
         Dim nThisIndex As Integer
         Dim strToolTip As String
-        Dim dwMailerShellPath As String
-        Dim dwMailerName As String
-        Dim str As System.Windows.Forms.ToolBarButton
+        Dim strMailerShellPath As String
+        Dim strMailerName As String
+        Dim btn As System.Windows.Forms.ToolBarButton
 
         ToolBar1.Buttons.Clear()
 
@@ -456,13 +449,13 @@ Partial Public Class frmMain
             ' TOOLBAR_BUTTONS, and id 0 is the separator.
             ToolBar1.Buttons(nThisIndex).ImageIndex = g_AppSettings.MainWindow_Toolbar_Buttons(i)
             ToolBar1.Buttons(nThisIndex).ToolTipText = strToolTip
-            str = ToolBar1.Buttons(nThisIndex)
+            btn = ToolBar1.Buttons(nThisIndex)
 
             Select Case g_AppSettings.MainWindow_Toolbar_Buttons(i)
                 Case 0                                      'セパレート
-                    str.Style = ToolBarButtonStyle.Separator
+                    btn.Style = ToolBarButtonStyle.Separator
                 Case TOOLBAR_BUTTONS.MAILCHECK              'ドロップダウン
-                    str.Style = ToolBarButtonStyle.DropDownButton
+                    btn.Style = ToolBarButtonStyle.DropDownButton
 
                 Case TOOLBAR_BUTTONS.SHELLMAILER
                     ' Index 9 holds the mailer icon, after nine fixed images. On a refresh the old
@@ -474,24 +467,24 @@ Partial Public Class frmMain
                     ImageList1.Images.Add(GetMailerIcon(False, g_AppSettings.Mailer_CustomPath))
                     mnuViewShellMailer.Image = ImageList1.Images.Item(9)
                     mnuTaskTray2(7).Image = ImageList1.Images.Item(9)
-                    str.ImageIndex = ImageList1.Images.Count() - 1
+                    btn.ImageIndex = ImageList1.Images.Count() - 1
 
                     ' An empty custom path means the default mailer is looked up.
                     If g_AppSettings.Mailer_CustomPath = "" Then
-                        dwMailerShellPath = GetMailerShellPath("", dwMailerName)
+                        strMailerShellPath = GetMailerShellPath("", strMailerName)
                     Else
-                        dwMailerName = System.IO.Path.GetFileNameWithoutExtension(g_AppSettings.Mailer_CustomPath)
-                        dwMailerShellPath = g_AppSettings.Mailer_CustomPath
+                        strMailerName = System.IO.Path.GetFileNameWithoutExtension(g_AppSettings.Mailer_CustomPath)
+                        strMailerShellPath = g_AppSettings.Mailer_CustomPath
                     End If
 
 
                     If g_AppSettings.MainWindow_Toolbar_Text_Visible Then
-                        str.Text = "メーラー"
+                        btn.Text = "メーラー"
                     End If
 
-                    str.ToolTipText = dwMailerName
+                    btn.ToolTipText = strMailerName
                     ' Tag holds the path used to start the mailer.
-                    str.Tag = dwMailerShellPath
+                    btn.Tag = strMailerShellPath
             End Select
 
         Next
