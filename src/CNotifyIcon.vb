@@ -77,10 +77,10 @@ Public Class CNotifyIcon
     ''' <summary>
     ''' WM_USER + 2 to + 5, i.e. 1026 to 1029, delivered in lParam of TRAY_CALLBACK.
     ''' </summary>
-    Private Const NIN_BALLOONSHOW As Integer = (&H400 + 2)
-    Private Const NIN_BALLOONHIDE As Integer = (&H400 + 3)
-    Private Const NIN_BALLOONTIMEOUT As Integer = (&H400 + 4)
-    Private Const NIN_BALLOONUSERCLICK As Integer = (&H400 + 5)
+    Private Const NIN_BALLOONSHOW As Integer = (WM_USER + 2)
+    Private Const NIN_BALLOONHIDE As Integer = (WM_USER + 3)
+    Private Const NIN_BALLOONTIMEOUT As Integer = (WM_USER + 4)
+    Private Const NIN_BALLOONUSERCLICK As Integer = (WM_USER + 5)
 
     Private Const NIF_MESSAGE As Integer = &H1
     Private Const NIF_ICON As Integer = &H2
@@ -318,8 +318,8 @@ Public Class CNotifyIcon
         Else
             ' Only fields never assigned are replaced by space strings of each field's size;
             ' values set through the properties are kept.
-            If (Me.m_NID_A2.szTip Is Nothing) Then Me.m_NID_A2.szTip = New String(" "c, 128)
-            If Me.m_NID_A2.szInfo Is Nothing Then Me.m_NID_A2.szInfo = New String(" "c, 256)
+            If (Me.m_NID_A2.szTip Is Nothing) Then Me.m_NID_A2.szTip = New String(" "c, NOTIFY_SZTIP_SIZE_A)
+            If Me.m_NID_A2.szInfo Is Nothing Then Me.m_NID_A2.szInfo = New String(" "c, NOTIFY_SZINFO_SIZE_A)
             If Me.m_NID_A2.szInfoTitle Is Nothing Then Me.m_NID_A2.szInfoTitle = New String(" "c, NOTIFY_SZINFOTITLE_SIZE_A)
             Shell_NotifyIconA(Flag, Me.m_NID_A2)
 

@@ -206,38 +206,38 @@ Public Class frmNotify
             Dim iScreenHeight As Integer = System.Windows.Forms.Screen.GetWorkingArea(New System.Drawing.Point(0, 0)).Bottom ' высота доступной части экрана
             Dim iScreenTop As Integer = System.Windows.Forms.Screen.GetWorkingArea(New System.Drawing.Point(0, 0)).Top ' верхняя теоретическая граница доступной части экрана
             Dim iScreenLeft As Integer = System.Windows.Forms.Screen.GetWorkingArea(New System.Drawing.Point(0, 0)).Left ' левая теоретическая граница доступной части экрана
-            Dim iAreaHeight As Integer = ThisImg.Size.Width ' ширина части консоли
-            Dim iAreaWidth As Integer = ThisImg.Size.Height     ' высота части консоли
+            Dim iAreaWidth As Integer = ThisImg.Size.Width ' ширина части консоли
+            Dim iAreaHeight As Integer = ThisImg.Size.Height     ' высота части консоли
             ThisImg.Dispose()
 
             ' The picture is clamped to the working area. A 2000-pixel-wide image on a 1920-wide
             ' area gives 1920.
-            If iScreenWidth - iScreenLeft < iAreaHeight Then iAreaHeight = iScreenWidth - iScreenLeft
-            If iScreenHeight - iScreenTop < iAreaWidth Then iAreaWidth = iScreenHeight - iScreenTop
+            If iScreenWidth - iScreenLeft < iAreaWidth Then iAreaWidth = iScreenWidth - iScreenLeft
+            If iScreenHeight - iScreenTop < iAreaHeight Then iAreaHeight = iScreenHeight - iScreenTop
 
             Select Case Me.PropSnapScreen
                 Case ENUM_SCREEN_SNAP.BOTTOM
-                    Me.Left = iScreenWidth - iAreaHeight
+                    Me.Left = iScreenWidth - iAreaWidth
                     Me.Top = iScreenHeight
-                    Me.Width = iAreaHeight
+                    Me.Width = iAreaWidth
                     Me.Height = 1
 
                 Case ENUM_SCREEN_SNAP.TOP
-                    Me.Left = iScreenWidth - iAreaHeight
+                    Me.Left = iScreenWidth - iAreaWidth
                     Me.Top = iScreenTop
-                    Me.Width = iAreaHeight
+                    Me.Width = iAreaWidth
                     Me.Height = 1
 
                 Case ENUM_SCREEN_SNAP.LEFT
                     Me.Left = iScreenLeft
-                    Me.Top = iScreenHeight - iAreaWidth
-                    Me.Height = iAreaWidth
+                    Me.Top = iScreenHeight - iAreaHeight
+                    Me.Height = iAreaHeight
                     Me.Width = 1
 
                 Case ENUM_SCREEN_SNAP.RIGHT
                     Me.Left = iScreenWidth
-                    Me.Top = iScreenHeight - iAreaWidth
-                    Me.Height = iAreaWidth
+                    Me.Top = iScreenHeight - iAreaHeight
+                    Me.Height = iAreaHeight
                     Me.Width = 1
             End Select
 
@@ -251,11 +251,11 @@ Public Class frmNotify
                     Me.Size = New Size(PictureBox1.Size.Width, 1)
                     ' m_Max is the full size along the slide direction: the height for top and
                     ' bottom, the width for left and right.
-                    m_Max = iAreaWidth
+                    m_Max = iAreaHeight
                 Case ENUM_SCREEN_SNAP.LEFT, ENUM_SCREEN_SNAP.RIGHT
                     'Го левого и правого нижнего угла: 
                     Me.Size = New Size(1, PictureBox1.Size.Height)
-                    m_Max = iAreaHeight
+                    m_Max = iAreaWidth
             End Select
 
             ' The starting position is kept as the fixed edge the slide is measured from.

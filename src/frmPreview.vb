@@ -632,11 +632,11 @@ ByVal lParam As IntPtr) As Integer
         oMyMenuItem.Text = "規定"
         oMyMenuItem.Checked = True
         oMenuItem.MenuItems.Add(oMyMenuItem)
-        AddHandler oMyMenuItem.Click, AddressOf AnyClick
+        AddHandler oMyMenuItem.Click, AddressOf mnuEncoding_Click
 
-        Dim oNull As New MyMenuItem
-        oNull.Text = "-"
-        oMenuItem.MenuItems.Add(oNull)
+        Dim oSeparator As New MyMenuItem
+        oSeparator.Text = "-"
+        oMenuItem.MenuItems.Add(oSeparator)
 
         Dim oSR As New System.IO.StreamReader(strFile, System.Text.Encoding.GetEncoding("SHIFT_JIS"))
         Dim strData As String = oSR.ReadToEnd()
@@ -685,10 +685,10 @@ ByVal lParam As IntPtr) As Integer
 
                         If f_bMenuStart = False Then
                             oMenuItem.MenuItems.Add(f)
-                            AddHandler f.Click, AddressOf AnyClick
+                            AddHandler f.Click, AddressOf mnuEncoding_Click
                         Else
                             oMyMenuItem.MenuItems.Add(f)
-                            AddHandler f.Click, AddressOf AnyClick
+                            AddHandler f.Click, AddressOf mnuEncoding_Click
                         End If
                     End If
                 Catch
@@ -697,14 +697,14 @@ ByVal lParam As IntPtr) As Integer
         Next
     End Sub
 
-    Public Sub AnyClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Sub mnuEncoding_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             Dim i As Integer
             Dim j As Integer
             For i = 0 To Me.mnuViewEncodings.MenuItems.Count - 1
                 Me.mnuViewEncodings.MenuItems(i).Checked = False
-                For j = 0 To CType(Me.mnuViewEncodings.MenuItems(i), MenuItem).MenuItems.Count - 1
-                    CType(Me.mnuViewEncodings.MenuItems(i), MenuItem).MenuItems(j).Checked = False
+                For j = 0 To Me.mnuViewEncodings.MenuItems(i).MenuItems.Count - 1
+                    Me.mnuViewEncodings.MenuItems(i).MenuItems(j).Checked = False
                 Next
             Next
 
@@ -713,16 +713,13 @@ ByVal lParam As IntPtr) As Integer
             f.Checked = True
             m_bImageFirstProcess = False
             If f.Number = 0 AndAlso f.WebName = "" AndAlso f.EncodingName = "" Then
-                Dim strTarget As String = m_Body
-                SetBody(strTarget, False)
+                SetBody(m_Body, False)
                 Exit Sub
             Else
-                Dim asciiBytes() As Byte
+                Dim sjisBytes() As Byte
                 ' The mail file is read as Shift_JIS, so this gives back its bytes.
-                asciiBytes = System.Text.Encoding.GetEncoding("SHIFT_JIS").GetBytes(m_Body)
-                Dim strText As String
-                strText = System.Text.Encoding.GetEncoding(f.Number).GetString(asciiBytes)
-                SetBody(strText, False)
+                sjisBytes = System.Text.Encoding.GetEncoding("SHIFT_JIS").GetBytes(m_Body)
+                SetBody(System.Text.Encoding.GetEncoding(f.Number).GetString(sjisBytes), False)
             End If
             m_bImageFirstProcess = True
             DrawImages()
